@@ -1,0 +1,49 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents Taux_Bitrate_Audio As System.Windows.Forms.TrackBar
+    Friend WithEvents Label6 As System.Windows.Forms.LinkLabel
+    Friend WithEvents AudioMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents VariableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConstantToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label26 As System.Windows.Forms.LinkLabel
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents Taux_Bitrate_Audio2 As System.Windows.Forms.TrackBar
+    Friend WithEvents AudioMenuStrip2 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents VariableToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConstantToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExportXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AllerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DébutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FinToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PlageContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents SupprimerToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SupprimerToutToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExporterXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GrandesIcônesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DétailsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PetitesIcônesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ListeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MosaïquesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Button22 As System.Windows.Forms.Button
+    Friend WithEvents SubtitleMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents SupprimerToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LanguageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DéfautToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ForcéToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExporterToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IncrustationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CapturerImageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VoirRecadrageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents proc_thread As System.Windows.Forms.ComboBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents LargeurMenuStrip As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents PToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,80 @@
+Imports System.IO
+Imports System.Net
+
+Class Web_update
+
+    Private version As String
+
+	Public Shared Downuri As String
+
+    ' Get If Your connected
+    Private Declare Function InternetGetConnectedState Lib "wininet" _
+    (ByRef conn As Long, ByVal val As Long) As Boolean
+    ' End
+
+    Shared Sub Main()
+
+        ' Get If Your connected
+        Dim Conn As Long
+        If Not InternetGetConnectedState(Conn, 0) Then Exit Sub
+        ' End
+
+        Dim strReader As StreamReader
+        Dim objStream As Stream
+        Dim strUri As String = "http://downloads.example/Files/videotool.version.html"
+        Downuri = "http://downloads.example/Files/videotool.exe"
+
+        Dim objRequest As HttpWebRequest = WebRequest.Create(strUri.ToString())
+        Dim objResponse As HttpWebResponse = objRequest.GetResponse()
+        Dim length As Int32
+        objStream = objResponse.GetResponseStream()
+
+        Dim Bytes(100000) As [Byte]
+
+        Dim rc, numToRead As Int32
+        numToRead = Bytes.Length
+        length = 0
+        Do While (numToRead > 0)
+            ' Try reading in the required # of bytes	
+            rc = objStream.Read(Bytes, length, numToRead)
+
+            ' Check for a completed aborted download
+            '  and terminate our reading loop accordingly
+            If (rc = 0) Then Exit Do
+
+            ' Increment the number of bytes read
+            length += rc
+
+            ' Decrement the number of bytes remaining
+            ' for this file
+            numToRead -= rc
+        Loop
+
+        ' Write the bytes read to disk
+        Dim objfs As New FileStream(routine.GetTempDir_Windows() & "version.txt", System.IO.FileMode.OpenOrCreate, FileAccess.Write)
+        objfs.Write(Bytes, 0, length)
+        objStream.Close()
+        objfs.Close()
+
+        strReader = New StreamReader(routine.GetTempDir_Windows() & "version.txt")
+
+        Dim i As Int32
+        i = CInt(strReader.ReadToEnd().Replace(".", "").Substring(0, 4))
+        strReader.Close()
+
+        ' End
+
+		If i > CInt(String.Format("{0}", My.Application.Info.Version.ToString).Replace(".", "")) Then
+            Try
+                Dialog2.ShowDialog()
+            Catch ex As Exception
+                routine.wtrace(ex)
+            End Try
+
+        Else
+            MessageBox.Show("Il n'y a pas de mise à jour disponible.", "Mise à jour", MessageBoxButtons.OK)
+        End If
+
+    End Sub
+
+End Class
