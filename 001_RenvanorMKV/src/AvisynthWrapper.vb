@@ -140,6 +140,22 @@ Partial Module AvisynthWrapper
         Private _vi As AVSDLLVideoInfo
         Private _colorspace As AviSynthColorSpace
         Private _sampleType As AudioSampleType
+        ''' <summary>
+        ''' Opens the clip through the native wrapper: func is "Import" (a file) or "Eval" (script text).
+        ''' A failure frees the native handle and raises the wrapper's message.
+        ''' </summary>
+        Public Sub New(ByVal func As String, ByVal arg As String, ByVal forceColorspace As AviSynthColorSpace, ByVal env As AviSynthScriptEnvironment)
+            If dimzon_avs_init_2(_avs, func, arg, _vi, _colorspace, _sampleType, forceColorspace.ToString()) <> 0 Then
+                Dim err As String = getLastError()
+                CleanUp(False)
+                Throw New AviSynthException(err)
+            End If
+        End Sub
+
+        Private Sub CleanUp(ByVal disposing As Boolean)
+            If _avs <> IntPtr.Zero Then dimzon_avs_destroy(_avs)
+            _avs = IntPtr.Zero
+        End Sub
         Private Function getLastError() As String
             Dim sb As New System.Text.StringBuilder(1024)
             ' The native call returns the message length. Setting Length to it drops the

@@ -275,12 +275,6 @@ Partial Public Class Form1
         End If
     End Sub
 
-    ''' <summary>
-    ''' This flag is Shared, so one flag serves every Form1 instance. It starts False, so
-    ''' Width_TB_Scroll does nothing until something sets it True. It is cleared while the handler
-    ''' sets Value itself.
-    ''' </summary>
-    Private Shared move_width As Boolean
     Private Sub Width_TB_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Width_TB.Scroll 'hors multiple (tb)
         ' The value is kept across calls so that the scroll direction is known. On the first call
         ' it is 0, which counts as moving up.

@@ -152,7 +152,7 @@ Partial Public Class Form1
             For Each i In export.videotrack
                 PisteVideo.Items.Add(String.Concat(i.StreamKindPos.ToString, " :: ", i.info))
             Next
-            PisteVideo.SelectedIndex = export.get_IDtoStreamID(export.vstream)
+            PisteVideo.SelectedIndex = export.IDtoStreamID(export.vstream)
 
             pisteaudio.Items.Clear()
             For Each i In export.audiotrack
@@ -177,8 +177,8 @@ Partial Public Class Form1
 
             If pisteaudio.Items.Count Then
                 Try
-                    pisteaudio.SelectedIndex = IIf(export.get_IDtoListIndex(export.astream) > -1, export.get_IDtoListIndex(export.astream) + 0, 0)
-                    PisteAudio2.SelectedIndex = IIf(export.get_IDtoListIndex(export.astream2) > -1, export.get_IDtoListIndex(export.astream2) + 0, 0)
+                    pisteaudio.SelectedIndex = IIf(export.IDtoListIndex(export.astream) > -1, export.IDtoListIndex(export.astream) + 0, 0)
+                    PisteAudio2.SelectedIndex = IIf(export.IDtoListIndex(export.astream2) > -1, export.IDtoListIndex(export.astream2) + 0, 0)
                 Catch ex As Exception
                     wtrace(ex.Message)
                 End Try

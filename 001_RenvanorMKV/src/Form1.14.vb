@@ -273,7 +273,7 @@ Partial Public Class Form1
         i = ListView2.Items.Add(get_framepos())
         ' The new chapter starts at the current frame and ends at duree_frame - 1. Its language
         ' and country come from the settings.
-        i.Tag = New Chapitre("Texte", get_framepos(), export.duree_frame - 1, export.v_FrameRate, My.Settings.Chapter_Language, My.Settings.Chapter_Country)
+        i.Tag = New Chapitre("Texte", CLng(get_framepos()), export.duree_frame - 1, CDbl(export.v_FrameRate), My.Settings.Chapter_Language, My.Settings.Chapter_Country)
         ListView2.SelectedItems.Clear()
         i.Selected = True
         Panel1.Refresh()

@@ -214,7 +214,7 @@ Partial Public Class Form1
                 Next
                 If b = False Then
                     i = ListView2.Items.Add(get_framepos())
-                    i.Tag = New Chapitre(String.Format("Chapitre {0:g}", nc), d, d, export.v_FrameRate, My.Settings.Chapter_Language, My.Settings.Chapter_Country)
+                    i.Tag = New Chapitre(String.Format("Chapitre {0:g}", nc), d, d, CDbl(export.v_FrameRate), My.Settings.Chapter_Language, My.Settings.Chapter_Country)
                     ' nc counts only chapters added in this run, starting at 0.
                     nc = nc + 1
                     Panel1.Refresh()

@@ -29,7 +29,7 @@ Partial Public Class Form1
         ' IIf evaluates both branches, so GetNextMod runs even when the product is already a
         ' multiple. With a factor of 1.5, 720 gives 1080, which is not a multiple of 16, so it is
         ' rounded up. Math.Min keeps the result within the slider's maximum.
-        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * arcible(export, True), GetNextMod(Height_Tx.Text * arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
+        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * get_arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * get_arcible(export, True), GetNextMod(Height_Tx.Text * get_arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
         ' The preset is written again after the width change so the box always ends at it.
         Height_Tx.Text = 1080
     End Sub
@@ -37,19 +37,19 @@ Partial Public Class Form1
     Private Sub PToolStripMenuItem4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PToolStripMenuItem4.Click
         Height_Tx.Text = 720
         ' Same steps as the 1080 preset.
-        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * arcible(export, True), GetNextMod(Height_Tx.Text * arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
+        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * get_arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * get_arcible(export, True), GetNextMod(Height_Tx.Text * get_arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
         Height_Tx.Text = 720
     End Sub
 
     Private Sub PToolStripMenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PToolStripMenuItem3.Click
         Height_Tx.Text = 576
-        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * arcible(export, True), GetNextMod(Height_Tx.Text * arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
+        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * get_arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * get_arcible(export, True), GetNextMod(Height_Tx.Text * get_arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
         Height_Tx.Text = 576
     End Sub
 
     Private Sub PToolStripMenuItem2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PToolStripMenuItem2.Click
         Height_Tx.Text = 480
-        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * arcible(export, True), GetNextMod(Height_Tx.Text * arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
+        Width_TB.Value = Math.Min(IIf((Height_Tx.Text * get_arcible(export, True)) Mod My.Settings.Modulo = 0, Height_Tx.Text * get_arcible(export, True), GetNextMod(Height_Tx.Text * get_arcible(export, True), My.Settings.Modulo)), Width_TB.Maximum)
         Height_Tx.Text = 480
     End Sub
 

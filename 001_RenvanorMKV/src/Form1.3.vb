@@ -109,7 +109,7 @@ Partial Public Class Form1
                 For Each t As MediaInfoTextTrack In .texttrack
                     For Each ch As MediaInfoTextChapterTrack In t.chapter
                         Dim x As ListViewItem = ListView2.Items.Add(ch.libelle)
-                        x.Tag = New Chapitre(ch.libelle, ch.starttime, ch.starttime, .v_FrameRate, My.Settings.Chapter_Language, My.Settings.Chapter_Country)
+                        x.Tag = New Chapitre(ch.libelle, ch.starttime, ch.starttime, CDbl(.v_FrameRate), My.Settings.Chapter_Language, My.Settings.Chapter_Country)
                         ListView2.SelectedItems.Clear()
                         x.Selected = True
                         Panel1.Refresh()

@@ -94,6 +94,16 @@ Partial Public Class Form1
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Draws a one-pixel vertical gradient (light to dark green) down the 18 px band of Panel1,
+    ''' at column x from row y.
+    ''' </summary>
+    Private Sub Degrade(ByVal x As Long, ByVal y As Integer)
+        Using g As Graphics = Panel1.CreateGraphics(), b As New Drawing2D.LinearGradientBrush(New Rectangle(0, y, 1, 18), Color.FromArgb(255, 177, 250, 178), Color.FromArgb(255, 43, 91, 45), 90.0F)
+            g.FillRectangle(b, New Rectangle(CInt(x), y, 1, 18 - y))
+        End Using
+    End Sub
+
 #End Region
 
     Private Sub ListView1_MouseUp(sender As Object, e As MouseEventArgs) Handles ListView1.MouseUp

@@ -50,7 +50,6 @@ Partial Public Class Form1
     ''' the same field.
     ''' </summary>
     Public Shared volume_audio As Long
-    Public no_combobox2 As Boolean
     Dim LVColumnLVUsersLastHit2 As Long
     Public listview2_click As Boolean
 

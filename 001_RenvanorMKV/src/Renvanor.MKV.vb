@@ -98,7 +98,7 @@ Partial Public Class Form1
 
         ' The height is derived from the width. For example, a width of 640 with an arcible result
         ' of 2 gives 320.
-        croppedHeight = Math.Ceiling(croppedWidth / arcible(export))
+        croppedHeight = Math.Ceiling(croppedWidth / get_arcible(export))
         targetheight = Math.Ceiling(targetimage.Width / (sourceimage.Width / sourceimage.Height))
         ' Centres the frame vertically. With a box 480 high and an image 360 high, the offset is
         ' 60.
@@ -116,7 +116,7 @@ Partial Public Class Form1
 
     Private Sub MarkIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarkIn.Click
         Dim myframe As Long
-        Long.TryParse(framepos, myframe)
+        Long.TryParse(get_framepos(), myframe)
         Dim yy As Long = 0
         Long.TryParse(FrameOut.Text, yy)
         ' An empty or unreadable Out field counts as 0. The first Mark In with no Out yet
@@ -134,9 +134,9 @@ Partial Public Class Form1
                     tmp_sp.DebutFromFrame = yy
                     ' Stored times sit one frame before the current position. At 25 fps that is
                     ' 0.04 s earlier.
-                    tmp_sp.fin = (currentpos - (1 / export.v_FrameRate))
+                    tmp_sp.fin = (get_currentpos() - (1 / export.v_FrameRate))
                 Else
-                    tmp_sp.debut = (currentpos - (1 / export.v_FrameRate))
+                    tmp_sp.debut = (get_currentpos() - (1 / export.v_FrameRate))
                 End If
                 item.Tag = tmp_sp
                 refresh_item(item)
@@ -150,7 +150,7 @@ Partial Public Class Form1
         Dim myframe As Long
         Long.TryParse(FrameIn.Text, myframe)
         Dim yy As Long = 0
-        Long.TryParse(framepos, yy)
+        Long.TryParse(get_framepos(), yy)
         If yy < myframe Then
             FrameIn.Text = String.Format("{0}", yy)
             FrameOut.Text = String.Format("{0}", myframe)
@@ -161,10 +161,10 @@ Partial Public Class Form1
             For Each item As ListViewItem In ListView1.SelectedItems
                 Dim tmp_sp As routine.SyncPoint = item.Tag
                 If yy < myframe Then
-                    tmp_sp.debut = (currentpos - (1 / export.v_FrameRate))
+                    tmp_sp.debut = (get_currentpos() - (1 / export.v_FrameRate))
                     tmp_sp.FinFromFrame = myframe
                 Else
-                    tmp_sp.fin = (currentpos - (1 / export.v_FrameRate))
+                    tmp_sp.fin = (get_currentpos() - (1 / export.v_FrameRate))
                 End If
                 item.Tag = tmp_sp
                 refresh_item(item)
@@ -257,7 +257,7 @@ Partial Public Class Form1
         Dim numberRegex As Regex = New Regex("^(([0-9]+)(\.*)([0-9]*))$")
         Dim zz As Double
         If Not numberRegex.IsMatch(sender.text) Then
-            sender.text = String.Format("{0}", framepos)
+            sender.text = String.Format("{0}", get_framepos())
             wtrace("Caractères erronés " & sender.text)
         End If
         ' Runs on every keystroke, so the selected items follow the text as it is typed.

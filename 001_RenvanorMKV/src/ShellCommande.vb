@@ -340,7 +340,7 @@ Public Class SortWrapper
     '   the private variable sortColumn to retrieve the sort
     '	value from the appropriate column
 
-    Friend sortItem As ListViewItem
+    Public sortItem As ListViewItem
     Friend sortColumn As Integer
 
     Public Sub New(ByVal Item As ListViewItem, ByVal iColumn As Integer)

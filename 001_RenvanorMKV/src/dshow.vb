@@ -198,7 +198,7 @@ Public Module DShow
         If Source = "" Then Exit Sub
         If Not fg Is Nothing Then
             fg.Stop()
-            Marshal.ReleaseComObject(fg)
+            If Marshal.IsComObject(fg) Then Marshal.ReleaseComObject(fg)
         End If
         fg = Nothing
         bs = Nothing
@@ -593,7 +593,7 @@ Public Module DShow
     Public Sub ReleaseObjet(ByVal o As Object)
         Try
             If Not o Is Nothing Then
-                Marshal.ReleaseComObject(o)
+                If Marshal.IsComObject(o) Then Marshal.ReleaseComObject(o)
                 o = Nothing
             End If
         Catch ex As Exception

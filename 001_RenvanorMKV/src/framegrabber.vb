@@ -151,7 +151,7 @@ Public Module framegrabber
                 ' GetBitmapBits writes a bitmap info header followed by the pixel rows. The copy
                 ' starts past the header and takes buffer minus the header size bytes.
                 ptrDifference = Marshal.SizeOf(FormatObject.BmiHeader)
-                Dim tmp As IntPtr = CInt(tempBuffer) + ptrDifference
+                Dim tmp As IntPtr = New IntPtr(tempBuffer.ToInt64() + ptrDifference)
 
                 Marshal.Copy(tmp, dwords, 0, buffer - ptrDifference)
                 Marshal.Copy(dwords, 0, bmpPtr, buffer - ptrDifference)
@@ -588,7 +588,7 @@ Public Module framegrabber
 
             ' The grabber buffer holds only pixel rows with no header, so the offset stays 0,
             ' unlike in grab.
-            Dim tmp As IntPtr = CInt(tmpBuffer) + offset
+            Dim tmp As IntPtr = New IntPtr(tmpBuffer.ToInt64() + offset)
             ' Image is flipped vertically
             Dim dwords As Byte()
             ' Same row padding as in grab: width 5 gives 16 bytes per row, width 6 gives 20.
@@ -975,7 +975,7 @@ Public Module framegrabber
             hr = SampleGrabber.GetCurrentBuffer(bufferSize, tmpBuffer)
             DsError.ThrowExceptionForHR(hr)
 
-            Dim tmp As IntPtr = CInt(tmpBuffer) + offset
+            Dim tmp As IntPtr = New IntPtr(tmpBuffer.ToInt64() + offset)
             ' Image is flipped vertically
             Dim dwords As Byte()
             Dim Stride As Integer = width * 3 + width Mod 4 ' Must be a multiple of 4

@@ -127,6 +127,20 @@ Public Module routine
         Return Licence
     End Function
     ''' <summary>
+    ''' Adds the built-in presets after "Défaut": x264's defaults under each speed preset of
+    ''' Form1.preset_table, flagged internal so they are neither saved nor edited.
+    ''' </summary>
+    Public Sub make_default_preset(ByVal lv As ListView)
+        For i As Integer = 1 To Form1.preset_table.Length - 1
+            Dim o As x264opts = New x264opts().defaut()
+            o.preset = i
+            o.titre = Form1.preset_table(i)
+            o.description = "x264 --preset " & o.titre
+            lv.Items.Add(o.titre).Tag = o
+            lv.Items(lv.Items.Count - 1).SubItems.Add(o.description)
+        Next
+    End Sub
+    ''' <summary>
     ''' A setting of 0 means every core. Any other value is clamped to 1..ProcessorCount, so 16 on
     ''' an 8-core machine gives 8 and a negative value gives 1.
     ''' </summary>
@@ -2971,6 +2985,37 @@ Public Module routine
         Public Function Clone() As x264opts
             Return MemberwiseClone()
 
+        End Function
+
+        ''' <summary>
+        ''' The built-in "Défaut" preset: x264's own defaults, which make_optsx264 writes as no option.
+        ''' </summary>
+        Public Function defaut() As x264opts
+            titre = "Défaut"
+            description = "Réglages par défaut de x264"
+            isinternal = True
+            preset = 6
+            tune = ""
+            profile = ""
+            extra_options = ""
+            options = ""
+            [ref] = 3
+            [bframes] = 3
+            [cabac] = True
+            [_8x8dct] = True
+            [weightp] = 2
+            [b_pyramid] = 1
+            [b_adapt] = 1
+            [direct] = 1
+            [_me] = 1
+            [subme] = 7
+            [trellis] = 1
+            [aq_strength] = 1.0
+            [psy_rd] = 1.0
+            [deblock_1] = 6
+            [deblock_2] = 6
+            [rc_lookahead] = 40
+            Return Me
         End Function
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean

@@ -61,7 +61,7 @@ Partial Public Class Form1
         Framerate.SelectedIndex = My.Settings.framerate
         Aspect_Ratio.SelectedIndex = My.Settings.aspect_ratio
         Codec_Audio.SelectedIndex = My.Settings.codec_audio
-        Bitrate_Audio.SelectedIndex = My.Settings.bitrate_video
+        Bitrate_Audio.SelectedIndex = My.Settings.bitrate_audio
         Sample_Rate.SelectedIndex = My.Settings.sample_rate
         Extension.SelectedIndex = My.Settings.extension
         mask_file.Text = My.Settings.mask_file
@@ -96,11 +96,8 @@ Partial Public Class Form1
         'C:\WINDOWS\Fonts
         Dim dirFonts As DirectoryInfo
 
-        ' The fonts folder is derived from System32's parent. For example, C:\Windows\System32
-        ' gives C:\Windows\fonts.
-        dirFonts = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.System)) 'System32
-        dirFonts = dirFonts.Parent
-        dirFonts = New DirectoryInfo(dirFonts.FullName + "\fonts")
+        ' The system fonts folder, e.g. C:\Windows\Fonts.
+        dirFonts = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.Fonts))
 
         If dirFonts.Exists = True Then
             Dim files() As FileInfo

@@ -193,7 +193,7 @@ Partial Public Class Form1
         Return imageout
     End Function
 
-    Private Sub Categorie_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Categorie_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Categorie.SelectedIndexChanged
         'Categorie selectionnee
         If UCase(sender.Text) = "MANUEL" Then
             'Ok, tant pis
@@ -252,7 +252,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Codec_Video_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Codec_Video_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Codec_Video.SelectedIndexChanged
         'Le CODEC VIDEO
         If sender.selectedindex <> 0 Then Me.Categorie.SelectedIndex = 0
         'Spécial Adobe Flash
@@ -271,19 +271,19 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Codec_Audio_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Codec_Audio_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Codec_Audio.SelectedIndexChanged
         'Le CODEC audio
         If sender.selectedindex <> 0 Then Me.Categorie.SelectedIndex = 0
     End Sub
 
-    Private Sub Modele_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Modele_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Modele.SelectedIndexChanged
         If Extension.Text <> UCase(find_profile(Me.Modele.Text.ToString).extension) Then
             Extension.Items.Add(UCase(find_profile(Me.Modele.Text.ToString).extension))
         End If
         Extension.Text = find_profile(Me.Modele.Text.ToString).extension
     End Sub
 
-    Private Sub Extension_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Extension_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Extension.SelectedIndexChanged
         Dim element As ListViewItem
         ' Planned output names depend on the extension, so each one is rebuilt from the source
         ' path in column 1.
@@ -292,7 +292,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         'Le bouton permettant de choisir le nouveau dossier
         Dim myfolderbrowser As New FolderBrowserDialog
         myfolderbrowser.Description = "Choisir un dossier pour copier les fichiers à convertir"
@@ -308,7 +308,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub PathDest_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PathDest_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PathDest.TextChanged
         ' Setting Text below raises TextChanged again. The empty-text exit ends the pass after a
         ' clear, and the second pass after adding "\" changes nothing, so the handler never loops.
         If sender.text.ToString = "" Then
@@ -325,7 +325,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim element As ListViewItem
         For Each element In Me.ListView1.Items
             element.SubItems(2).Text = make_filename(element.SubItems(1).Text, "", Me.PathDest.Text, Me.mask_file.Text, "")

@@ -19,7 +19,7 @@ Partial Public Class Form1
         InitializeComponent()
 
     End Sub
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
         subtitle_show(sender)
     End Sub
 
@@ -34,7 +34,7 @@ Partial Public Class Form1
         H_Subtitle.Visible = sender.checked
     End Sub
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
 
 
         Me.Cursor = Cursors.WaitCursor
@@ -191,7 +191,7 @@ Partial Public Class Form1
             End If
         End Try
     End Sub
-    Private Sub Button13_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Button13_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button13.Click
         Me.Cursor = Cursors.WaitCursor
         ' This disables the whole form rather than calling FormActivate, and Finally re-enables
         ' it.
@@ -234,7 +234,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer1.Tick
         Try
             ' The trackbar counts frames. For example, a position of 2.0 with an AvgTimePerFrame
             ' of 0.04 gives frame 50.
@@ -255,7 +255,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub TrackBar1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TrackBar1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBar1.Scroll
         Try
             If Not mp Is Nothing Then
                 ' This is the inverse of the Timer1_Tick mapping, turning a frame number back into
@@ -269,7 +269,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub TrackBar1_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TrackBar1_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar1.ValueChanged
         Try
 
 
@@ -281,17 +281,17 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub VerifyMAJToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub VerifyMAJToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles VerifyMAJToolStripMenuItem.Click
         Call miseajournet.verifierMaj()
     End Sub
 
-    Private Sub Button14_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Button14_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button14.Click
         ' Only the first list item is used, and an empty list throws here.
         patch_extended(ListView1.Items(0).SubItems.Item(1).Text, 0)
 
     End Sub
 
-    Private Sub Button15_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Button15_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button15.Click, Button16.Click
         ' This is a shared handler for both buttons, chosen by control name, so renaming either
         ' button stops its branch from running.
         Select Case sender.name
@@ -302,7 +302,7 @@ Partial Public Class Form1
         End Select
 
     End Sub
-    Private Sub Button17_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button17_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button17.Click
         Dim Width As Integer
         Dim Height As Integer
         Dim avs_file As String = ""
@@ -381,7 +381,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub DS_Dimension_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub DS_Dimension_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DS_Dimension.SelectedIndexChanged
         ' SelectedIndex is used as a Boolean, so only index 0 gives False and enables the custom
         ' width and height fields. Any other index, including -1, disables them.
         If sender.selectedindex Then

@@ -1,7 +1,7 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub GoQuenc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GoQuenc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoQuenc.Click
         Me.Cursor = Cursors.WaitCursor
         FormActivate(False)
         Me.ProgressBar1.Visible = True
@@ -115,14 +115,14 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub QuEnc_VideoBitrate_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub QuEnc_VideoBitrate_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles QuEnc_VideoBitrate.LostFocus
         ' Keeps the bitrate in 0..9000; text that is not numeric becomes 0.
         If Not IsNumeric(QuEnc_VideoBitrate.Text) Then QuEnc_VideoBitrate.Text = 0
         If Val(QuEnc_VideoBitrate.Text) < 0 Then QuEnc_VideoBitrate.Text = 0
         If Val(QuEnc_VideoBitrate.Text) > 9000 Then QuEnc_VideoBitrate.Text = 9000
     End Sub
 
-    Private Sub QuEnc_Dimension_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub QuEnc_Dimension_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles QuEnc_Dimension.SelectedIndexChanged
 
         ' sender.text is late bound, so this handler relies on Option Strict Off.
         Dim o As Object = sender.text
@@ -152,7 +152,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub QuEnc_VBR_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub QuEnc_VBR_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles QuEnc_VBR.CheckedChanged
         If sender.checked = True Then
             QuEnc_BitrateMax.Visible = True
             Label50.Visible = True
@@ -164,7 +164,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub QuEnc_VideoCodec_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub QuEnc_VideoCodec_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles QuEnc_VideoCodec.SelectedIndexChanged
         Dim o As Object = sender.text
         If o = "MPEG-1" Then
             QuEnc_Dimension.Text = "VCD"
@@ -181,7 +181,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub QuEnc_BitrateMax_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub QuEnc_BitrateMax_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles QuEnc_BitrateMax.LostFocus
         If Not IsNumeric(sender.Text) Then sender.Text = QuEnc_VideoBitrate.Text
 
         ' A maximum below the average bitrate is raised to it, but 0 is left as is. With average
@@ -192,7 +192,7 @@ Partial Public Class Form1
 
 
     'CODEC VIDEO VFW
-    Private Sub VFW_CodecVideo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub VFW_CodecVideo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VFW_CodecVideo.SelectedIndexChanged
 
         ' The first codec whose description matches the selection decides which controls are
         ' shown.
@@ -217,7 +217,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub VFW_CodecSetup_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub VFW_CodecSetup_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles VFW_CodecSetup.MouseUp
 
         ' A right click shows the codec's About box; any other button opens its configuration.
         Select Case e.Button
@@ -242,7 +242,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub VFW_Dimension_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub VFW_Dimension_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VFW_Dimension.SelectedIndexChanged
 
         ' Any nonzero index, including -1 for no selection, counts as True; only index 0 enables
         ' the custom size fields.
@@ -261,7 +261,7 @@ Partial Public Class Form1
     End Sub
 
     'CONVERSION VFW
-    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
 
         'Fonction conversion a la volee.
         Dim strAVSPath As String = ""
@@ -351,7 +351,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub VFW_Dimension_H_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub VFW_Dimension_H_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles VFW_Dimension_H.LostFocus
         ' Rounds down to a multiple of Multiple_MOD. With 16, 485 becomes 480.
         sender.text = Val(sender.text) - (Val(sender.text) Mod My.Settings.Multiple_MOD)
     End Sub
@@ -459,7 +459,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
         If ListView1.SelectedItems.Count > 0 Then
             ' Form4 edits fichier_temp; the result is written back to the Tag of the first
             ' selected item only.

@@ -36,13 +36,13 @@ Partial Public Class Form1
         InfoLbl12.Text = getinfofile(source, "BitRate/String", StreamKind.Audio)
         InfoLbl13.Text = getinfofile(source, "SamplingRate/String", StreamKind.Audio)
     End Sub
-    Private Sub SélectionnerToutToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SélectionnerToutToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SélectionnerToutToolStripMenuItem1.Click
         ' Only highlighted rows are checked, not every row in the list.
         For Each i As ListViewItem In ListView1.SelectedItems
             i.Checked = True
         Next
     End Sub
-    Private Sub DésactiverToutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DésactiverToutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DésactiverToutToolStripMenuItem.Click
         For Each i As ListViewItem In ListView1.SelectedItems
             i.Checked = False
         Next
@@ -72,7 +72,7 @@ Partial Public Class Form1
             End If
         End If
     End Sub
-    Private Sub InformationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub InformationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InformationsToolStripMenuItem.Click
         Dim t As Integer
         Dim tpsec As Integer
         Dim msg As String = "nombre de fichiers importés : " & ListView1.Items.Count & vbCrLf
@@ -97,14 +97,14 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
         ' The message only appears while a debugger is attached.
         If Debugger.IsAttached Then
             MsgBox("hit")
         End If
     End Sub
 
-    Private Sub Resolution_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Resolution_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Resolution.SelectedIndexChanged
         ' The Resolution combo's item order must line up with video_format entries. The aspect
         ' combo follows the par_index of the entry at the same position.
         Aspect_Ratio.SelectedIndex = video_format(sender.selectedindex).par_index
@@ -250,13 +250,14 @@ Partial Public Class Form1
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles x264_VideoBitrate_lbl.LinkClicked
         ' This does nothing on an empty list, because the dialog needs an item to work from.
         If ListView1.Items.Count Then
+            Dim calc_debit As New calc_debit
             calc_debit.debit_video = Val(x264_VideoBitrate.Text)
             calc_debit.debit_audio = Val(x264_AudioBitrate.Text)
             If ListView1.SelectedItems.Count Then
                 ' The dialog uses the first highlighted row, or else the first row in the list.
-                calc_debit.lvi = ListView1.SelectedItems(0)
+                calc_debit.lvi = New fileexport(ListView1.SelectedItems(0).SubItems(1).Text)
             Else
-                calc_debit.lvi = ListView1.Items(0)
+                calc_debit.lvi = New fileexport(ListView1.Items(0).SubItems(1).Text)
             End If
             calc_debit.ShowDialog()
             ' A value of -1 or below from the dialog leaves the current bitrate text unchanged.

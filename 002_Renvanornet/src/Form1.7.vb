@@ -174,7 +174,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub CarréToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CarréToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CarréToolStripMenuItem.Click
         ' The modified copy is written back to Tag, so the change is kept even if fichier is a
         ' value type.
         Dim fich As fichier
@@ -185,7 +185,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub ToolStripMenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem5.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag
@@ -200,7 +200,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub ToolStripMenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem6.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag
@@ -214,13 +214,13 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub ToolStripTextBox1_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ToolStripTextBox1_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripTextBox1.KeyDown
         ' Moving focus to the menu makes the text box lose focus, which triggers its LostFocus
         ' handler to apply the value.
         If e.KeyData = Keys.Enter Then ContextMenuStrip1.Focus()
     End Sub
 
-    Private Sub ToolStripTextBox1_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripTextBox1_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripTextBox1.LostFocus
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             ' Evaluate runs once per selected item, and after the first pass the text is already a
@@ -258,7 +258,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Copy_methode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Copy_methode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Copy_methode.SelectedIndexChanged
         Select Case sender.selectedindex
             Case 1
                 Ffmpeg_mux.Visible = True
@@ -288,7 +288,7 @@ Partial Public Class Form1
         End Select
     End Sub
 
-    Private Sub SourceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SourceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SourceToolStripMenuItem.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag
@@ -299,11 +299,11 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub ToolStripMenuItem7_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ToolStripMenuItem7_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ToolStripMenuItem7.KeyDown
         If e.KeyData = Keys.Enter Then ContextMenuStrip1.Focus()
     End Sub
 
-    Private Sub ToolStripMenuItem7_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem7_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem7.LostFocus
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             sender.text = Evaluate(sender.text)
@@ -329,7 +329,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub DAR43ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DAR43ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DAR43ToolStripMenuItem.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag
@@ -339,7 +339,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub DAR169ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DAR169ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DAR169ToolStripMenuItem.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag
@@ -349,7 +349,7 @@ Partial Public Class Form1
         Next
     End Sub
 
-    Private Sub SourceToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SourceToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SourceToolStripMenuItem1.Click
         Dim fich As fichier
         For Each item As ListViewItem In ListView1.SelectedItems
             fich = item.Tag

@@ -28,7 +28,7 @@ Module Module3
              CType(Marshal.PtrToStructure(pData, GetType(BitmapInfoHeader)),  _
              BitmapInfoHeader)
             ' Pixel data starts right after the header, which is bih.Size bytes long.
-            Dim ptr As IntPtr = New IntPtr(pData.ToInt32() + bih.Size)
+            Dim ptr As IntPtr = New IntPtr(pData.ToInt64() + bih.Size)
             Dim pxf As System.Drawing.Imaging.PixelFormat
             Select Case bih.BitCount
                 Case 24
@@ -59,7 +59,7 @@ Module Module3
         Dim res As Bitmap = Nothing
         If (Not (FGM) Is Nothing) Then
             iMC.Stop()
-            Marshal.ReleaseComObject(FGM)
+            If Marshal.IsComObject(FGM) Then Marshal.ReleaseComObject(FGM)
             FGM = Nothing
             iMP = Nothing
             iMC = Nothing
@@ -135,7 +135,7 @@ Module Module3
             End If
         Finally
             ' The graph is always released, so the result is Nothing whenever a step fails.
-            Marshal.ReleaseComObject(FGM)
+            If Marshal.IsComObject(FGM) Then Marshal.ReleaseComObject(FGM)
             FGM = Nothing
             iMP = Nothing
             iMC = Nothing

@@ -159,7 +159,7 @@ Public Class XVID
     ''' Only replaces an existing entry. For an unknown name it returns False and adds nothing; use
     ''' add for new names.
     ''' </summary>
-    Public Function setparam(ByVal libelle As String, ByVal Value_Renamed) As Boolean
+    Public Function setparam(ByVal libelle As String, ByVal Value_Renamed As Object) As Boolean
         Dim i As Integer
         setparam = False
         For i = 1 To UBound(pass)

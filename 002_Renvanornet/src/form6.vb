@@ -106,7 +106,7 @@ Public Class Form6
             bmiHdr = DirectCast(System.Runtime.InteropServices.Marshal.PtrToStructure(bmpPtr, GetType(BitmapInfoHeader)), BitmapInfoHeader) 'This structure will be populated by a call to GetCurrentImage
             ' The pixel data starts right after the header, so its address is the header address
             ' plus bmiHdr.Size.
-            dataPtr = CType(CInt(bmpPtr) + bmiHdr.Size, IntPtr) 'we need the BitmapInfoHeader to get the correct offset to it. 
+            dataPtr = New IntPtr(bmpPtr.ToInt64() + bmiHdr.Size) 'we need the BitmapInfoHeader to get the correct offset to it. 
             Select Case bmiHdr.BitCount
                 Case 24
                     pixFmt = PixelFormat.Format24bppRgb
