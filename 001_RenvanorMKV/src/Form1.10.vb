@@ -175,7 +175,7 @@ Partial Public Class Form1
                 End If
 
                 Dim rc As routine.api.RECT
-                Call routine.api.GetClientRect(PictureBox1.Handle, rc)
+                rc = New routine.api.RECT(PictureBox1.ClientRectangle)
 
                 Dim DestinationHeight As Integer
                 Dim DestinationLeft As Integer

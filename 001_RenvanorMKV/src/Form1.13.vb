@@ -267,7 +267,7 @@ Partial Public Class Form1
         save_alljobs()
     End Sub
 
-    Private Sub SupprimerToutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SupprimerToutToolStripMenuItem.Click
+    Private Sub SupprimerToutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SupprimerToutToolStripMenuItem.Click, Button12.Click
         For Each item As ListViewItem In Batch_LV.Items
             item.Remove()
             ' The job's working folder and its contents are deleted only when CheckBox4 is

@@ -177,8 +177,8 @@ Partial Public Class Form1
 #End Region
 
     Private Sub SupprimerToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SupprimerToolStripMenuItem1.Click
-        ' Menu deletion goes through the Button17 handler.
-        Button17_Click(Button17, Nothing)
+        ' Menu deletion goes through the Button18 handler.
+        Button18_Click(Button18, Nothing)
     End Sub
 
     Private Sub SupprimerToutToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SupprimerToutToolStripMenuItem1.Click

@@ -230,10 +230,10 @@ Partial Public Class Form1
 
         End If
         For Each x In fe.infomedia
-            ' The string argument becomes the single character ":", so "Video::Format" splits
+            ' The key splits on the character ":", so "Video::Format" splits
             ' into "Video", "" and "Format". The node key is at index 0 and the field name at
             ' index 2.
-            Dim i() As String = x.key.split("::")
+            Dim i() As String = x.key.split(":"c)
             If Not TreeView1.Nodes.ContainsKey(i(0)) Then TreeView1.Nodes.Add(i(0), i(0))
             ' ID and "Nom complet" go to the top, Format second and other Format fields third.
             ' Entries that arrive later push earlier inserts down, so the final order depends
@@ -241,9 +241,9 @@ Partial Public Class Form1
             If i(2).Equals("ID") Then
                 TreeView1.Nodes(i(0)).Nodes.Insert(0, i(2) & " = " & x.value)
             ElseIf i(2).Equals("Format") Then
-                TreeView1.Nodes(i(0)).Nodes.Insert(1, i(2) & " = " & x.value)
+                TreeView1.Nodes(i(0)).Nodes.Insert(Math.Min(1, TreeView1.Nodes(i(0)).Nodes.Count), i(2) & " = " & x.value)
             ElseIf i(2).Contains("Format") Then
-                TreeView1.Nodes(i(0)).Nodes.Insert(2, i(2) & " = " & x.value)
+                TreeView1.Nodes(i(0)).Nodes.Insert(Math.Min(2, TreeView1.Nodes(i(0)).Nodes.Count), i(2) & " = " & x.value)
             ElseIf i(2).Equals("Nom complet") Then
                 TreeView1.Nodes(i(0)).Nodes.Insert(0, i(2) & " = " & x.value)
             Else

@@ -52,10 +52,11 @@ Partial Public Class Form1
             Do
                 s = s.Substring(1, s.Length - 1)
             Loop Until s.StartsWith("/")
-
-            sOptions &= "," & String.Format("drawtext=text='{0}':fontfile={1}:fontsize={2}:x={3}:y={4}:fontcolor=red", Application.ProductName, s, Math.Round(fe.w_dest * 0.05), 20, 20)
-
+            s = ":fontfile=" & s
+        Else
+            s = ""
         End If
+        sOptions &= "," & String.Format("drawtext=text='{0}'{1}:fontsize={2}:x={3}:y={4}:fontcolor=red", Application.ProductName, s, Math.Round(fe.w_dest * 0.05), 20, 20)
         Return sOptions
     End Function
     Function insert_demo(ByVal fe As fileexport, ByVal filenumber As Integer) As String
@@ -125,6 +126,8 @@ Partial Public Class Form1
                 If InStr(".avi.mpg.mts.wmv.mod.tod.m2t.dv.flv.vob.mp4.mov.mkv.ts", x.ToLower) <> 0 Then
 
                     Dim fe As fileexport = New fileexport(sSource)
+                    ' Comme Button1 : un fichier sans piste vidéo ou audio est refusé avec son message.
+                    If fe.videotrack.Count < 1 Or fe.audiotrack.Count < 1 Then MsgBox(IIf(fe.videotrack.Count < 1, "Le fichier ne comporte aucune piste vidéo", "Le fichier ne comporte aucune piste audio") + vbCrLf + "Importation impossible", MsgBoxStyle.Critical, "Erreur") : Continue For
 
                     If fe IsNot Nothing Then
                         With fe

@@ -196,7 +196,7 @@ Partial Public Class Form1
 
             If e.Modifiers = Keys.Shift Then
 
-                SupprimerToutToolStripMenuItem2_Click(SupprimerToutToolStripMenuItem2, Nothing)
+                SupprimerToutToolStripMenuItem1_Click(SupprimerToutToolStripMenuItem1, Nothing)
 
             Else
 

@@ -381,11 +381,11 @@ Partial Class Form1
         Button11.Location = New Point(160, 173)
         Button11.Size = New Size(28, 22)
         Button11.Text = "..."
-        RadioButton1.AutoSize = True
         RadioButton1.Location = New Point(8, 202)
+        RadioButton1.Size = New Size(80, 20)
         RadioButton1.Text = "MKV"
-        RadioButton2.AutoSize = True
-        RadioButton2.Location = New Point(90, 202)
+        RadioButton2.Location = New Point(100, 202)
+        RadioButton2.Size = New Size(80, 20)
         RadioButton2.Text = "MP4"
         'volume (Panel3_Paint / Panel3_MouseDown)
         Panel3.Location = New Point(8, 616)
@@ -1209,7 +1209,7 @@ Partial Class Form1
         CheckBox1.Location = New Point(4, 619)
         CheckBox1.Text = "Synchro"
         CheckBox2.AutoSize = True
-        CheckBox2.Location = New Point(100, 619)
+        CheckBox2.Location = New Point(110, 619)
         CheckBox2.Text = "N° d'image"
         CheckBox3.AutoSize = True
         CheckBox3.Location = New Point(220, 619)
@@ -1315,6 +1315,9 @@ Partial Class Form1
         AddHandler ListView1.DragDrop, AddressOf Form1_DragDrop
         AddHandler Batch_LV.DragEnter, AddressOf Form1_DragEnter
         AddHandler Batch_LV.DragDrop, AddressOf Form1_DragDrop
+        'comme TabControl.DisplayRectangle sous .NET, crée le handle : sous Mono, sans lui, la rangée d'onglets
+        'n'est pas comptée et Form1_Resize (appelé par ClientSize) place les contrôles des onglets trop bas
+        TabControl1.Handle.ToInt64()
         Me.AllowDrop = True
         Me.ClientSize = New Size(1150, 720)
         Me.Controls.AddRange(New Control() {Button1, Button6, Button7, Button2, Label22, ComboBox2, Label18, Destination_TB, Button11, RadioButton1, RadioButton2, Panel3, RunBtn, PauseBtn, StopBtn, Button3, ProgressBar1, TrackBar1, PictureBox1, TabControl1, StatusStrip1})

@@ -107,6 +107,7 @@ Public Class MediaInfo
     Public Sub New()
         Handle = MediaInfoA_New()
         MediaInfoA_Option(Handle, U8("CharSet"), U8("UTF-8"))
+        MediaInfoA_Option(Handle, U8("Legacy"), U8("1")) ' rend les anciens champs (« Codec ») que lit le code
     End Sub
 
     Protected Overrides Sub Finalize()

@@ -16,13 +16,13 @@ Class Web_update
 
         ' Get If Your connected
         Dim Conn As Long
-        If Not InternetGetConnectedState(Conn, 0) Then Exit Sub
+        If Not If(Environment.OSVersion.Platform = PlatformID.Win32NT, InternetGetConnectedState(Conn, 0), My.Computer.Network.IsAvailable) Then Exit Sub
         ' End
 
         Dim strReader As StreamReader
         Dim objStream As Stream
-        Dim strUri As String = "http://downloads.example/Files/videotool.version.html"
-        Downuri = "http://downloads.example/Files/videotool.exe"
+        Dim strUri As String = My.Settings.Update_Uri
+        Downuri = My.Settings.Update_Downuri
 
         Dim objRequest As HttpWebRequest = WebRequest.Create(strUri.ToString())
         Dim objResponse As HttpWebResponse = objRequest.GetResponse()

@@ -130,7 +130,7 @@ Public Module DShow
 
 
                 Dim rc_pbox As New routine.api.RECT()
-                routine.api.GetClientRect(pbox.Handle, rc_pbox)
+                rc_pbox = New routine.api.RECT(pbox.ClientRectangle)
                 ' d is the client height minus the height the picture needs at full client width.
                 ' For a 640x480 box and a 16:9 source, 640/1.778 = 360, so d = 120 and e = 60,
                 ' which centres a 360-high window with 60 px bands.
@@ -385,7 +385,7 @@ Public Module DShow
             p_GraphBuilder.Connect(DsFindPin.ByDirection(IIf(p_Splitter Is Nothing, p_Source, p_Splitter), PinDirection.Output, 0), DsFindPin.ByDirection(p_VideoDecoder, PinDirection.Input, 0))
 
             Dim rc_pbox As New routine.api.RECT()
-            routine.api.GetClientRect(pbox.Handle, rc_pbox)
+            rc_pbox = New routine.api.RECT(pbox.ClientRectangle)
 
             ' This is the same letterbox arithmetic as in viewfile_Auto. CUInt throws
             ' OverflowException when the result is negative, which happens when the video at full

@@ -43,9 +43,10 @@ Public Module routine
     ''' <summary>
     ''' Returns the 8.3 form of an existing path. The buffer holds 1024 characters. When the API
     ''' returns 0 this throws, so a file that cannot be resolved makes the fileexport constructor
-    ''' fail.
+    ''' fail. Unix has no 8.3 form: the path is its own short path.
     ''' </summary>
     Public Function ShortPathName(ByVal Path As String) As String
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return Path
         Dim sb As New System.Text.StringBuilder(1024)
         Dim i As Integer = Interop.GetShortPathName(Path, sb, 1024)
         If i <> 0 Then
@@ -742,7 +743,7 @@ Public Module routine
         Dim fps As Double
         Dim values() As String
         Try
-            psi = New ProcessStartInfo(quote(get_ffmpeg()))
+            psi = New ProcessStartInfo(If(Environment.OSVersion.Platform = PlatformID.Unix, get_ffmpeg(), quote(get_ffmpeg())))
             With psi
                 fps = Val(getmediainfofile(source, "FrameRate", StreamKind.Visual))
                 If frame = -1 Then
@@ -1652,7 +1653,7 @@ Public Module routine
             source_premux = premux()
             ispremux = My.Settings.Premux
             premux_mode = My.Settings.premux_mode
-            premux_ffmpeg_CB = My.Settings.premux_vcodec
+            premux_ffmpeg_CB = My.Settings.premux_vsync
             premux_ffmpeg_acodec = My.Settings.premux_acodec
             premux_ffmpeg_audiodelay = My.Settings.premux_async
             ' ispremux is loaded just above, so reading muxfile here may run the premux.
@@ -1898,7 +1899,7 @@ Public Module routine
 
             Dim delayadudio As String = ""
             If IsNumeric(premux_ffmpeg_audiodelay) = True And Val(premux_ffmpeg_audiodelay) > 0 Then
-                delayadudio = String.Format(" -vf resampler=async={0}", premux_ffmpeg_audiodelay)
+                delayadudio = String.Format(" -af aresample=async={0}", premux_ffmpeg_audiodelay)
             End If
 
 
@@ -1906,7 +1907,7 @@ Public Module routine
 
             ' Global codec, vsync, the last audio codec option and the resampler come before the
             ' per-stream maps and options.
-            argsL = String.Format("-y -i {0} -c:v {1}{2}{3}{4}{5} {6}", quote(sourcefile), premux_ffmpeg_CB, vsync, acodecstr, delayadudio, argsL, quote(sourceout))
+            argsL = String.Format("-y -i {0} -c:v {1}{2}{3}{4}{5} {6}", quote(sourcefile), If(vsync = "" And premux_ffmpeg_CB <> "", premux_ffmpeg_CB, "copy"), vsync, acodecstr, delayadudio, argsL, quote(sourceout))
 
             cmd = New ShellCommande
             cmd.filename = get_ffmpeg()

@@ -189,6 +189,7 @@ Partial Public Class Form1
         ' for 4/3 it gives 540 and 18. Below 1.25, the height exceeds 576 and the offset goes
         ' negative, so the top and bottom are cropped.
         g.DrawImage(imagesource, 0, CInt((imageout.Height - CInt(imageout.Width / ar)) / 2), imageout.Width, CInt(imageout.Width / ar))
+        g.Dispose() ' sous Mono (libgdiplus), le dessin n'est reporté dans l'image qu'à la libération du Graphics
         imagesource.Dispose()
         Return imageout
     End Function

@@ -66,6 +66,15 @@ Module miseajournet
         Try
             Dim Longueur As Integer
             Dim Chaine As New StringBuilder(32768)
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                ' Sans kernel32 : la valeur de la clé dans sa section, lue ligne à ligne
+                Dim Section As String = ""
+                For Each Ligne As String In IO.File.ReadAllLines(Fichier)
+                    Ligne = Ligne.Trim
+                    If Ligne.StartsWith("[") Then Section = Ligne.Trim("["c, "]"c) Else If String.Compare(Section, EnTete, True) = 0 And String.Compare(Ligne.Split("="c)(0).Trim, Variable, True) = 0 Then Return Ligne.Substring(Ligne.IndexOf("=") + 1).Trim
+                Next
+                Return Valeur
+            End If
             Longueur = GetPrivateProfileString(EnTete, Variable, Valeur, Chaine, 32768, Fichier)
             Return Chaine.ToString
 
@@ -108,9 +117,9 @@ Module miseajournet
 
             Dim NonUtilise As Integer = 0
 
-            If InternetGetConnectedState(NonUtilise, 0) <> 0 Then
+            If If(Environment.OSVersion.Platform = PlatformID.Win32NT, InternetGetConnectedState(NonUtilise, 0) <> 0, My.Computer.Network.IsAvailable) Then
 
-                download_file("http://updates.example/versions.ini", GetTempDir_Windows & "versions.ini")
+                download_file(My.Settings.Update_Uri, GetTempDir_Windows & "versions.ini")
                 Dim ValNouvelleVersion As String = INI_Charger(GetTempDir_Windows & "versions.ini", "RENVANOR.NET", "Version")
                 Dim ValInfos As String = INI_Charger(GetTempDir_Windows & "versions.ini", "RENVANOR.NET", "Infos")
                 Dim ValLienUrl As String = INI_Charger(GetTempDir_Windows & "versions.ini", "RENVANOR.NET", "URL")

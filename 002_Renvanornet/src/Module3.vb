@@ -44,6 +44,7 @@ Module Module3
             bmp = New Bitmap(bih.Width, bih.Height, bih.Width * (bih.BitCount >> 3), pxf, ptr)
             ' The image comes back as a bottom-up DIB, so it is flipped to read top-down.
             bmp.RotateFlip(RotateFlipType.RotateNoneFlipY)
+            bmp = bmp.Clone(New Rectangle(0, 0, bmp.Width, bmp.Height), pxf) ' copie : le tampon de GetCurrentImage est libéré ci-dessous
 
         Catch ex As Exception
             If Debugger.IsAttached Then
@@ -126,6 +127,7 @@ Module Module3
                 ' The frame is centred vertically. For 16:9 the height is 720/1.777 = 405, and the
                 ' top offset is CInt(85.5) = 86.
                 grtemp.DrawImage(bmp, 0, CInt((BMPTEMP.Height - CInt(BMPTEMP.Width / APR)) / 2), BMPTEMP.Width, CInt(BMPTEMP.Width / APR))
+                grtemp.Dispose() ' sous Mono (libgdiplus), le dessin n'est reporté dans l'image qu'à la libération du Graphics
                 bmp.Dispose()
                 res = BMPTEMP
             End If

@@ -119,6 +119,7 @@ Public Class Form6
             bmp = New Bitmap(bmiHdr.Width, bmiHdr.Height, bmiHdr.Width * (bmiHdr.BitCount >> 3), pixFmt, dataPtr)
             'Flip it
             bmp.RotateFlip(RotateFlipType.Rotate180FlipX)
+            bmp = bmp.Clone(New Rectangle(0, 0, bmp.Width, bmp.Height), pixFmt) ' copie : le tampon de GetCurrentImage est libéré ci-dessous
         Catch ex As Exception
             If Debugger.IsAttached Then
             End If
@@ -133,7 +134,7 @@ Public Class Form6
     Sub savepic(ByVal source As String, ByVal path As String, ByVal du As Double, Optional ByVal nbrimg As Double = 0.04)
         Dim current_pos As Double
         Dim name As String = sans_extension(New IO.FileInfo(source).Name)
-        Dim fichier As New IO.DirectoryInfo(path & "\" & name)
+        Dim fichier As New IO.DirectoryInfo(path & IO.Path.DirectorySeparatorChar & name)
         fichier.Create()
         ' Extraction always starts from the beginning of the video.
         iMP.put_CurrentPosition(0)
@@ -159,16 +160,16 @@ Public Class Form6
             Select Case ComboBox1.SelectedIndex
                 Case 0
                     ' The counter was already incremented, so file names start at 000001.
-                    filename = fichier.FullName & "\" & Format(i, "000000") & ".jpg"
+                    filename = fichier.FullName & IO.Path.DirectorySeparatorChar & Format(i, "000000") & ".jpg"
                     bmp.Save(filename, System.Drawing.Imaging.ImageFormat.Jpeg)
                 Case 1
-                    filename = fichier.FullName & "\" & Format(i, "000000") & ".bmp"
+                    filename = fichier.FullName & IO.Path.DirectorySeparatorChar & Format(i, "000000") & ".bmp"
                     bmp.Save(filename, System.Drawing.Imaging.ImageFormat.Bmp)
                 Case 2
-                    filename = fichier.FullName & "\" & Format(i, "000000") & ".png"
+                    filename = fichier.FullName & IO.Path.DirectorySeparatorChar & Format(i, "000000") & ".png"
                     bmp.Save(filename, System.Drawing.Imaging.ImageFormat.Png)
                 Case 3
-                    filename = fichier.FullName & "\" & Format(i, "000000") & ".tif"
+                    filename = fichier.FullName & IO.Path.DirectorySeparatorChar & Format(i, "000000") & ".tif"
                     bmp.Save(filename, System.Drawing.Imaging.ImageFormat.Tiff)
             End Select
 

@@ -80,10 +80,12 @@ Module html
         num_image = 1
         ' The step spreads the thumbnails from the first to the last frame. For 250 frames and 5
         ' thumbnails it is CInt(249/4) = 62, giving frames 1, 63, 125, 187 and 249.
-        For pas = 1 To CInt(Val(getinfofile(filename, "FrameCount", StreamKind.Visual))) Step CInt((CDbl(getinfofile(filename, "FrameCount", StreamKind.Visual)) - 1) / (nbrvignette - 1))
-            ' Frame number over frame rate, rounded to whole seconds, e.g. frame 125 at 25 fps
-            ' gives 00:00:05.
-            time = Format(TimeSerial(0, 0, CInt(pas / Val(getinfofile(filename, "FrameRate", StreamKind.Visual)))), "HH:mm:ss")
+        For pas = 1 To CInt(Val(getinfofile(filename, "FrameCount", StreamKind.Visual))) Step Math.Max(1, Int((CDbl(getinfofile(filename, "FrameCount", StreamKind.Visual)) - 1) / (nbrvignette - 1)))
+            ' Pas arrondi vers le bas : jamais moins de nbrvignette images, et pas une de plus
+            If num_image > nbrvignette Then Exit For
+            ' Start of the frame, in whole seconds (never past the last frame), e.g. frame 126 at
+            ' 25 fps gives 00:00:05.
+            time = Format(TimeSerial(0, 0, Int((pas - 1) / Val(getinfofile(filename, "FrameRate", StreamKind.Visual)))), "HH:mm:ss")
             cli(get_ffmpeg() & " -y -i """ & filename & """ -s " & largeur & "x" & hauteur & " -vframes 1 -ss " & time & " -f mjpeg """ & output & "_" & num_image & ".jpg""")
             PrintLine(fileid, "<IMG SRC=""" & dossier & "\" & extraire_filename(output & "_" & num_image & ".jpg", True) & """>")
             num_image = num_image + 1

@@ -38,6 +38,7 @@ Module Plugin
             End Select
         Catch ex As Exception
             Console.Error.WriteLine(nom & " : " & ex.Message)
+            If dossier_tmp IsNot Nothing Then Directory.Delete(dossier_tmp, True)
             Environment.Exit(1)
         End Try
     End Sub
@@ -62,7 +63,7 @@ Module Plugin
         Return "'" & s.Replace("'", "'\''") & "'"
     End Function
 
-    Function F(ByVal x As Double) As String
+    Function Nb(ByVal x As Double) As String
         Return x.ToString("0.######", CI)
     End Function
 
@@ -116,7 +117,7 @@ Module Plugin
         Return n
     End Function
 
-    ' Flux élémentaire sans horloge : la cadence se donne avant -i.
+    ' Flux vidéo élémentaire (sans horodatage).
     Function Brut(ByVal f As String) As Boolean
         Return {".h264", ".264", ".avc", ".26l", ".jsv", ".m2v", ".m1v", ".mpv", ".hevc", ".h265", ".265"}.Contains(Path.GetExtension(f).ToLower())
     End Function
@@ -152,7 +153,7 @@ Module Plugin
                     Dim tube As String = Dossier() & "/e" & k & If(outil = "x264", ".y4m", ".nut")
                     Dim d As Double
                     Dim ff As List(Of String) = Avs(c(i), tube, outil = "x264", ss, d)
-                    sh.Append("mkfifo " & Q(tube) & vbLf & String.Join(" ", ff.Select(AddressOf Q)) & " & p" & k & "=$!" & vbLf)
+                    sh.Append("mkfifo " & Q(tube) & vbLf & String.Join(" ", ff.Select(AddressOf Q)) & " 2>" & Q(tube & ".log") & " & p" & k & "=$!" & vbLf)
                     If outil = "ffmpeg" Then sh.Append("echo " & Q(String.Format("  Duration: {0:hh\:mm\:ss\.ff}, start: 0.000000, bitrate: N/A", TimeSpan.FromSeconds(d))) & " >&2" & vbLf)
                     tuer &= " $p" & k
                     c(i) = tube
@@ -160,16 +161,15 @@ Module Plugin
                 i += 1
             End While
             sh.Append(String.Join(" ", c.Select(AddressOf Q)) & vbLf & "rc=$?" & vbLf)
-            If tuer <> "" Then sh.Append("kill" & tuer & " 2>/dev/null" & vbLf)
+            If tuer <> "" Then sh.Append("kill" & tuer & " 2>/dev/null" & vbLf & "[ $rc = 0 ] || cat " & Q(Dossier()) & "/*.log >&2" & vbLf)
             sh.Append(If(outil = "mkvmerge", "[ $rc -le 1 ]", "[ $rc = 0 ]") & " || exit $rc" & vbLf)
         Next
-        Dim r As Integer
         Console.Out.Flush()
         If dossier_tmp Is Nothing AndAlso cmds.Count = 1 Then
-            r = execvp(cmds(0)(0), cmds(0).Concat({Nothing}).ToArray())
+            execvp(cmds(0)(0), cmds(0).Concat({Nothing}).ToArray())
         Else
             If dossier_tmp IsNot Nothing Then sh.Insert(0, "trap " & Q("rm -rf " & Q(dossier_tmp)) & " EXIT" & vbLf)
-            r = execvp("sh", {"sh", "-c", sh.ToString(), Nothing})
+            execvp("sh", {"sh", "-c", sh.ToString(), Nothing})
         End If
         Throw New Exception("exec impossible (" & Marshal.GetLastWin32Error() & ")")
     End Sub
@@ -185,7 +185,10 @@ Module Plugin
         While i < a.Count
             Dim v As String = If(i + 1 < a.Count, a(i + 1), "")
             Select Case a(i).ToLower()
-                Case "-add", "-cat" : ajouts.Add(v) : i += 1
+                Case "-add", "-cat"
+                    ' "fichier:chap" : fichier de chapitres, comme -chap.
+                    If v.ToLower().EndsWith(":chap") Then chap = v.Substring(0, v.Length - 5) Else ajouts.Add(v)
+                    i += 1
                 Case "-new" : sortie = v : neuf = True : i += 1
                 Case "-out" : sortie = v : i += 1
                 Case "-chap" : chap = v : i += 1
@@ -221,9 +224,9 @@ Module Plugin
                 Case "audio" : maps.AddRange({"-map", k & ":a:0"}) : flux.Add(fi)
                 Case ""
                     For Each d In Sonde(fi)
-                        If d.ContainsKey("codec_type") AndAlso (d("codec_type") = "video" OrElse d("codec_type") = "audio") Then flux.Add(fi)
+                        If d.ContainsKey("codec_type") AndAlso {"video", "audio", "subtitle"}.Contains(d("codec_type")) Then flux.Add(fi)
                     Next
-                    maps.AddRange({"-map", k & ":v?", "-map", k & ":a?"})
+                    maps.AddRange({"-map", k & ":v?", "-map", k & ":a?", "-map", k & ":s?"})
                 Case Else : maps.AddRange({"-map", k & ":#" & sel.Replace("trackid=", "")}) : flux.Add(fi)
             End Select
             For Each opt As String In parts.Skip(1)
@@ -235,7 +238,7 @@ Module Plugin
                             opts.AddRange({"-metadata:s:" & s, If(kv(0).ToLower() = "lang", "language=", "handler_name=") & v})
                         Next
                     Case "fps" : fk = v
-                    Case "delay" : io.AddRange({"-itsoffset", F(Val(v) / 1000)})
+                    Case "delay" : io.AddRange({"-itsoffset", Nb(Val(v) / 1000)})
                     Case "par" : pars.Add((o + 1) & "=" & v)
                 End Select
             Next
@@ -250,7 +253,7 @@ Module Plugin
             For Each d In Sonde(flux(s))
                 If d.ContainsKey("width") AndAlso Val(d("height")) > 0 Then
                     Dim r As String() = t(1).Split(":"c)
-                    opts.AddRange({"-aspect:" & s, F(Val(d("width")) * Val(r(0))) & ":" & F(Val(d("height")) * Val(r(1)))})
+                    opts.AddRange({"-aspect:" & s, Nb(Val(d("width")) * Val(r(0))) & ":" & Nb(Val(d("height")) * Val(r(1)))})
                     Exit For
                 End If
             Next
@@ -263,7 +266,7 @@ Module Plugin
             If tg.Contains("=") Then opts.AddRange({"-metadata", If(tg.ToLower().StartsWith("name="), "title=" & tg.Substring(5), tg)})
         Next
         Dim c As New List(Of String) From {"ffmpeg", "-y", "-hide_banner", "-v", "error", "-stats"}
-        c.AddRange(ins) : c.AddRange(maps) : c.AddRange({"-c", "copy"}) : c.AddRange(opts) : c.AddRange({"-f", "mp4", fin})
+        c.AddRange(ins) : c.AddRange(maps) : c.AddRange({"-c", "copy", "-c:s", "mov_text"}) : c.AddRange(opts) : c.AddRange({"-f", "mp4", fin})
         cmds.Add(c)
         If fin <> sortie Then cmds.Add(New List(Of String) From {"mv", "-f", fin, sortie})
         Return cmds
@@ -305,7 +308,7 @@ Module Plugin
     Function TsMuxer(ByVal a As List(Of String)) As List(Of List(Of String))
         Dim c As New List(Of String) From {"ffmpeg", "-y", "-hide_banner", "-v", "error", "-stats"}
         Dim maps As New List(Of String), asp As New List(Of String), cmds As New List(Of List(Of String))
-        Dim k As Integer = 0
+        Dim k As Integer = 0, m2ts As Boolean = a(a.Count - 1).ToLower().EndsWith(".m2ts")
         For Each l As String In LireTexte(a(0)).Split(ChrW(10))
             Dim parts As New List(Of String), cur As String = "", cite As Boolean = False
             For Each ch As Char In l.Trim()
@@ -321,22 +324,24 @@ Module Plugin
                 If kv.Length < 2 Then Continue For
                 Select Case kv(0).Trim().ToLower()
                     Case "fps" : fps = kv(1)
-                    Case "timeshift" : c.AddRange({"-itsoffset", F(Val(kv(1)) / 1000)})
+                    Case "timeshift" : c.AddRange({"-itsoffset", Nb(Val(kv(1)) / 1000)})
                     Case "ar"
                         ' Rapport d'affichage écrit dans le flux (le TS n'en porte pas).
                         Dim r As String() = kv(1).Split(":"c)
                         For Each d In Sonde(fi).Where(Function(x) x.ContainsKey("width"))
-                            If d("codec_name") = "h264" Then asp.AddRange({"-bsf:" & k, "h264_metadata=sample_aspect_ratio=" & F(Val(r(0)) * Val(d("height"))) & "/" & F(Val(r(1)) * Val(d("width")))})
+                            If d("codec_name") = "h264" Then asp.AddRange({"-bsf:" & k, "h264_metadata=sample_aspect_ratio=" & Nb(Val(r(0)) * Val(d("height"))) & "/" & Nb(Val(r(1)) * Val(d("width")))})
                             If d("codec_name") = "mpeg2video" Then asp.AddRange({"-bsf:" & k, "mpeg2_metadata=display_aspect_ratio=" & r(0) & "/" & r(1)})
                         Next
                 End Select
             Next
             c.AddRange({"-i", Envelopper(fi, fps, cmds)})
             maps.AddRange({"-map", k & If(video, ":v:0", ":a:0")})
+            ' LPCM : celui du Blu-ray en .m2ts, sinon AC-3 (le TS ne porte pas le PCM brut).
+            If parts(0).ToUpper() = "A_LPCM" Then asp.AddRange({"-c:" & k, If(m2ts, "pcm_bluray", "ac3")})
             k += 1
         Next
         c.AddRange(maps)
-        c.AddRange({"-c", "copy"}) : c.AddRange(asp) : c.AddRange({"-f", "mpegts", a(a.Count - 1)})
+        c.AddRange({"-c", "copy"}) : c.AddRange(asp) : c.AddRange({"-mpegts_m2ts_mode", If(m2ts, "1", "0"), "-f", "mpegts", a(a.Count - 1)})
         cmds.Add(c)
         Return cmds
     End Function
@@ -405,9 +410,9 @@ Module Plugin
     Dim saut, fini As Boolean, retour As Object
     Dim aA As List(Of Object), aN As Dictionary(Of String, Object)
     ' Graphe : filtres écrits, étiquettes déjà rendues, comptes d'usage (1re passe) et partages (2e passe).
-    Dim graphe As New List(Of String), memo As New Dictionary(Of Clip, String())
+    Dim graphe As New List(Of String), memo As New Dictionary(Of Tuple(Of Clip, Integer), String)
     Dim cnt As New Dictionary(Of String, Integer), pris As New Dictionary(Of String, Integer)
-    Dim passe, nf, ntexte As Integer
+    Dim passe, nf, ntexte As Integer, rep_script As String
 
     ' Lit le script et rend la commande ffmpeg qui écrit son image (et son son) dans sortie.
     Function Avs(ByVal f As String, ByVal sortie As String, ByVal y4m As Boolean, ByVal ss As String, ByRef d As Double) As List(Of String)
@@ -416,6 +421,7 @@ Module Plugin
         loc = New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         fonctions = New Dictionary(Of String, KeyValuePair(Of List(Of String), Integer))(StringComparer.OrdinalIgnoreCase)
         saut = False : fini = False
+        rep_script = Path.GetDirectoryName(Path.GetFullPath(f))
         Charger(f) : p = 0 : Executer()
         Dim c As Clip = TryCast(If(fini, retour, Var("last")), Clip)
         If c Is Nothing Then Throw New Exception(f & " : le script ne rend pas de clip")
@@ -423,9 +429,9 @@ Module Plugin
         Dim vo As String = Nothing, ao As String = Nothing
         For passe = 1 To 2
             graphe.Clear() : memo.Clear() : pris.Clear() : nf = 0
-            Dim e As String() = Emit(c)
-            vo = If(e(0) Is Nothing, Nothing, Filtre(U(e(0)), "format=yuv420p", False))
-            ao = If(e(1) Is Nothing OrElse y4m, Nothing, Filtre(U(e(1)), "anull", True))
+            vo = Emit(c, 0) : ao = If(y4m, Nothing, Emit(c, 1))
+            If vo IsNot Nothing Then vo = Filtre(U(vo), "format=yuv420p", False)
+            If ao IsNot Nothing Then ao = Filtre(U(ao), "anull", True)
         Next
         Dim r As New List(Of String) From {"ffmpeg", "-nostdin", "-hide_banner", "-v", "error", "-y"}
         r.AddRange(entrees) : r.AddRange({"-filter_complex", String.Join(";", graphe)})
@@ -436,9 +442,9 @@ Module Plugin
         Return r
     End Function
 
-    Function Filtre(ByVal e As String, ByVal f As String, ByVal audio As Boolean, Optional ByVal deux As Boolean = False) As String
+    Function Filtre(ByVal e As String, ByVal f As String, ByVal audio As Boolean) As String
         nf += 1
-        graphe.Add(e & f & "[" & If(audio, "a", "v") & nf & "]" & If(deux, "[a" & nf & "]", ""))
+        graphe.Add(e & f & "[" & If(audio, "a", "v") & nf & "]")
         Return If(audio, "a", "v") & nf
     End Function
 
@@ -459,32 +465,35 @@ Module Plugin
         Return "[" & b & (pris(l) - 1) & "]"
     End Function
 
-    ' Étiquettes image et son du clip (Nothing si absent).
-    Function Emit(ByVal c As Clip) As String()
-        If memo.ContainsKey(c) Then Return memo(c)
-        Dim r As String() = {Nothing, Nothing}
-        Select Case c.Kind
-            Case "src" : r = {c.SV, c.SA}
-            Case "gen" : r = {If(c.HasV, Filtre("", c.VF, False), Nothing), If(c.HasA, Filtre("", c.AF, True), Nothing)}
-            Case "dub" : r = {Emit(c.Ins(0))(0), Emit(c.Ins(1))(1)}
-            Case "mix"
-                r(0) = Emit(c.Ins(0))(0)
-                r(1) = Filtre(String.Concat(c.Ins.Select(Function(x) U(Emit(x)(1)))), c.AF, True)
-            Case "cat"
-                Dim s As String = ""
-                For Each x As Clip In c.Ins
-                    Dim e As String() = Emit(x)
-                    If c.HasV Then s &= U(e(0))
-                    If c.HasA Then s &= If(e(1) Is Nothing, "[" & Filtre("", "anullsrc=r=" & c.Rate & ":cl=" & Canaux(c.Ch) & ",atrim=end=" & F(x.Frames / x.Fps), True) & "]", U(e(1)))
-                Next
-                Dim l As String = Filtre(s, "concat=n=" & c.Ins.Count & ":v=" & If(c.HasV, 1, 0) & ":a=" & If(c.HasA, 1, 0), Not c.HasV, c.HasV And c.HasA)
-                r = {If(c.HasV, l, Nothing), If(c.HasA, If(c.HasV, "a" & l.Substring(1), l), Nothing)}
-            Case Else
-                Dim e As String() = Emit(c.Ins(0))
-                r(0) = If(e(0) Is Nothing OrElse c.VF Is Nothing, e(0), Filtre(U(e(0)), c.VF, False))
-                r(1) = If(e(1) Is Nothing OrElse c.AF Is Nothing, e(1), Filtre(U(e(1)), c.AF, True))
-        End Select
-        memo(c) = r
+    ' Étiquette du flux image (s = 0) ou son (s = 1) du clip, Nothing s'il n'en a pas ; seul ce qui sert est écrit.
+    Function Emit(ByVal c As Clip, ByVal s As Integer) As String
+        Dim cle As Tuple(Of Clip, Integer) = Tuple.Create(c, s)
+        If memo.ContainsKey(cle) Then Return memo(cle)
+        Dim r As String = Nothing, audio As Boolean = s = 1
+        If If(audio, c.HasA, c.HasV) Then
+            Select Case c.Kind
+                Case "src" : r = If(audio, c.SA, c.SV)
+                Case "gen" : r = Filtre("", If(audio, c.AF, c.VF), audio)
+                Case "dub" : r = Emit(c.Ins(s), s)
+                Case "mix" : r = If(audio, Filtre(String.Concat(c.Ins.Select(Function(x) U(Emit(x, 1)))), c.AF, True), Emit(c.Ins(0), 0))
+                Case "cat"
+                    Dim e As String = ""
+                    For Each x As Clip In c.Ins
+                        ' Son de chaque morceau à la durée de son image (raccord aligné), silence s'il n'en a pas.
+                        Dim d As String = ",atrim=end=" & Nb(x.Frames / x.Fps), xs As String = Emit(x, s)
+                        If Not audio OrElse Not c.HasV Then
+                            e &= U(xs)
+                        Else
+                            e &= "[" & If(xs Is Nothing, Filtre("", "anullsrc=r=" & c.Rate & ":cl=" & Canaux(c.Ch) & d, True), Filtre(U(xs), "apad" & d, True)) & "]"
+                        End If
+                    Next
+                    r = Filtre(e, "concat=n=" & c.Ins.Count & ":v=" & (1 - s) & ":a=" & s, audio)
+                Case Else
+                    Dim e As String = Emit(c.Ins(0), s), f As String = If(audio, c.AF, c.VF)
+                    r = If(e Is Nothing OrElse f Is Nothing, e, Filtre(U(e), f, audio))
+            End Select
+        End If
+        memo(cle) = r
         Return r
     End Function
 
@@ -506,6 +515,7 @@ Module Plugin
                 If prof = 0 Then T.Add(vbLf)
             ElseIf ch = """"c Then
                 If String.CompareOrdinal(s, i, """""""", 0, 3) = 0 Then j = s.IndexOf("""""""", i + 3) + 3 Else j = s.IndexOf(""""c, i + 1) + 1
+                If j <= i Then Throw New Exception(f & " : chaîne non fermée")
                 Dim n As Integer = If(s(i + 1) = """"c AndAlso j - i >= 6, 3, 1)
                 T.Add("""" & s.Substring(i + n, j - i - 2 * n))
             ElseIf Char.IsDigit(ch) OrElse (ch = "."c AndAlso i + 1 < s.Length AndAlso Char.IsDigit(s(i + 1))) Then
@@ -554,13 +564,13 @@ Module Plugin
             Select Case t0
                 Case "function" : p = Fin(p) + 1
                 Case "try"
-                    Dim f As Integer = Fin(p), l = loc, s = saut
+                    Dim f As Integer = Fin(p), l = loc, s = saut, tt = T
                     Try
                         p = T.IndexOf("{", p) + 1 : Executer()
                         p = Fin(f + 1) + 1
                     Catch ex As Exception
                         Console.Error.WriteLine("avs : " & ex.Message)
-                        loc = l : saut = s
+                        loc = l : saut = s : T = tt
                         p = T.IndexOf("{", f + 1) + 1 : Executer() : p += 1
                     End Try
                 Case "global" : p += 3 : glob(T(p - 2)) = Expr()
@@ -702,9 +712,14 @@ Module Plugin
         Return n
     End Function
 
+    ' Un chemin relatif du script part du dossier du script.
+    Function CheminAvs(ByVal f As String) As String
+        Return Chemin(If(Path.IsPathRooted(f), f, Path.Combine(rep_script, f)))
+    End Function
+
     ' Ouvre un fichier source comme entrée ffmpeg ; piste = rang absolu du flux son (FFAudioSource).
     Function Source(ByVal f As String, ByVal video As Boolean, ByVal audio As Boolean, Optional ByVal fps As Object = Nothing, Optional ByVal piste As Object = Nothing, Optional ByVal io As String() = Nothing) As Clip
-        f = Chemin(f)
+        f = CheminAvs(f)
         Dim k As Integer = entrees.LongCount(Function(x) x = "-i")
         entrees.AddRange(If(io, {})) : entrees.AddRange({"-i", f})
         Dim c As New Clip With {.Kind = "src", .Fps = 25}
@@ -726,8 +741,9 @@ Module Plugin
         c.HasV = c.SV IsNot Nothing : c.HasA = c.SA IsNot Nothing
         If fps IsNot Nothing Then c.Fps = CDbl(fps)
         c.Frames = du * c.Fps
-        Return c.Suite("setsar=1" & If(fps IsNot Nothing, ",fps=" & F(CDbl(fps)), ""), Nothing)
+        Return c.Suite("setsar=1" & If(fps IsNot Nothing, ",fps=" & Nb(CDbl(fps)), ""), Nothing)
     End Function
+
     ' Fonction du script (function Nom(clip c, ...) { ... }).
     Function Utilisateur(ByVal n As String, ByVal args As List(Of Object), ByVal nm As Dictionary(Of String, Object)) As Object
         Dim def = fonctions(n)
@@ -764,13 +780,13 @@ Module Plugin
             Case "loadplugin", "loadcplugin", "load_stdcall_plugin", "ffindex", "setmemorymax" : Return Nothing
             Case "import"
                 Dim sT = T, sp = p
-                Charger(Chemin(CStr(Arg(0, "path")))) : p = 0 : Executer()
+                Charger(CheminAvs(CStr(Arg(0, "path")))) : p = 0 : Executer()
                 T = sT : p = sp
                 Return Var("last")
             Case "directshowsource", "avisource", "avifilesource", "opendmlsource", "ffmpegsource2"
                 Return Source(CStr(Arg(0, "file")), CBool(Arg(-1, "video", True)), CBool(Arg(-1, "audio", True)), Arg(-1, "fps"))
             Case "ffvideosource", "mpeg2source", "avcsource", "dgsource"
-                Dim f As String = Chemin(CStr(Arg(0, "source")))
+                Dim f As String = CheminAvs(CStr(Arg(0, "source")))
                 If f.ToLower().EndsWith(".d2v") OrElse f.ToLower().EndsWith(".dga") Then
                     ' Projet DGIndex : 1re ligne l'en-tête, 2e le nombre de fichiers, puis les fichiers.
                     Dim l As String() = LireTexte(f).Split(ChrW(10))
@@ -781,7 +797,7 @@ Module Plugin
                 Return Source(CStr(Arg(0, "source")), False, True, Nothing, Arg(1, "track"))
             Case "imagesource", "imagereader"
                 Dim f As String = CStr(Arg(0, "file")), d As Integer = CInt(Arg(1, "start", 0.0)), e As Integer = CInt(Arg(2, "end", 1000.0)), r As Double = CDbl(Arg(3, "fps", 24.0))
-                Dim s As Clip = Source(f, True, False, Nothing, Nothing, If(f.Contains("%"), {"-framerate", F(r), "-start_number", d.ToString()}, {"-loop", "1", "-framerate", F(r)}))
+                Dim s As Clip = Source(f, True, False, Nothing, Nothing, If(f.Contains("%"), {"-framerate", Nb(r), "-start_number", d.ToString()}, {"-loop", "1", "-framerate", Nb(r)}))
                 s = s.Suite("trim=end_frame=" & (e - d + 1), Nothing) : s.Fps = r : s.Frames = e - d + 1
                 Return s
             Case "blankclip"
@@ -789,8 +805,8 @@ Module Plugin
                 b = New Clip With {.Kind = "gen", .HasV = True, .HasA = True, .Frames = CDbl(Arg(0, "length", 240.0)), .W = CInt(Arg(1, "width", If(b.W > 0, b.W, 640))),
                     .H = CInt(Arg(2, "height", If(b.H > 0, b.H, 480))), .Fps = CDbl(Arg(4, "fps", If(b.Fps > 0, b.Fps, 24.0))), .Rate = CInt(Arg(-1, "audio_rate", If(b.Rate > 0, b.Rate, 44100))),
                     .Ch = CInt(Arg(-1, "channels", If(b.Ch > 0, b.Ch, 1)))}
-                Dim d As String = F(b.Frames / b.Fps)
-                b.VF = "color=c=0x" & (CLng(Arg(-1, "color", 0.0)) And &HFFFFFF).ToString("X6") & ":s=" & b.W & "x" & b.H & ":r=" & F(b.Fps) & ":d=" & d & ",setsar=1"
+                Dim d As String = Nb(b.Frames / b.Fps)
+                b.VF = "color=c=0x" & (CLng(Arg(-1, "color", 0.0)) And &HFFFFFF).ToString("X6") & ":s=" & b.W & "x" & b.H & ":r=" & Nb(b.Fps) & ":d=" & d & ",setsar=1"
                 b.AF = "anullsrc=r=" & b.Rate & ":cl=" & Canaux(b.Ch) & ",atrim=end=" & d
                 Return b
             Case "audiodub"
@@ -804,7 +820,7 @@ Module Plugin
                 Dim a As Integer = CInt(Arg(0, "first_frame")), b As Integer = CInt(Arg(1, "last_frame", 0.0))
                 If b < 0 Then b = a - b - 1
                 Dim r As Clip = c.Suite("trim=start_frame=" & a & If(b > 0, ":end_frame=" & (b + 1), "") & ",setpts=PTS-STARTPTS",
-                    "atrim=start=" & F(a / c.Fps) & If(b > 0, ":end=" & F((b + 1) / c.Fps), "") & ",asetpts=PTS-STARTPTS")
+                    "atrim=start=" & Nb(a / c.Fps) & If(b > 0, ":end=" & Nb((b + 1) / c.Fps), "") & ",asetpts=PTS-STARTPTS")
                 r.Frames = If(b > 0, b - a + 1, c.Frames - a)
                 Return r
             Case "crop"
@@ -821,12 +837,12 @@ Module Plugin
                 Return r
             Case "bilinearresize", "bicubicresize", "lanczosresize", "lanczos4resize", "spline16resize", "spline36resize", "spline64resize", "pointresize", "gaussresize", "blackmanresize"
                 Dim algo As String = If(n.StartsWith("lanczos"), "lanczos", If(n.StartsWith("spline"), "spline", If(n.StartsWith("point"), "neighbor", n.Replace("resize", ""))))
-                Dim r As Clip = c.Suite("scale=" & CInt(Arg(0, "target_width")) & ":" & CInt(Arg(1, "target_height")) & ":flags=" & If(algo = "blackman", "lanczos", algo), Nothing)
+                Dim r As Clip = c.Suite("scale=" & CInt(Arg(0, "target_width")) & ":" & CInt(Arg(1, "target_height")) & ":flags=" & If(algo = "blackman", "lanczos", algo) & ",setsar=1", Nothing)
                 r.W = CInt(Arg(0, "target_width")) : r.H = CInt(Arg(1, "target_height"))
                 Return r
             Case "convertfps", "changefps", "assumefps"
                 Dim fps As Double = CDbl(Arg(0, "numerator")) / CDbl(Arg(1, "denominator", 1.0))
-                Dim r As Clip = c.Suite(If(n = "assumefps", "setpts=N/(" & F(fps) & "*TB),", "") & "fps=" & F(fps), Nothing)
+                Dim r As Clip = c.Suite(If(n = "assumefps", "setpts=N/(" & Nb(fps) & "*TB),", "") & "fps=" & Nb(fps), Nothing)
                 r.Fps = fps : If n <> "assumefps" Then r.Frames = c.Frames * fps / c.Fps
                 Return r
             Case "resampleaudio", "ssrc"
@@ -837,19 +853,25 @@ Module Plugin
             Case "fluxsmootht", "fluxsmoothst", "fluxsmooth" : Return c.Suite("hqdn3d", Nothing)
             Case "delayaudio"
                 Dim s As Double = CDbl(Arg(0, "seconds"))
-                Return c.Suite(Nothing, If(s >= 0, "adelay=delays=" & Math.Round(s * 1000) & ":all=1", "atrim=start=" & F(-s) & ",asetpts=PTS-STARTPTS"))
+                Return c.Suite(Nothing, If(s >= 0, "adelay=delays=" & Math.Round(s * 1000) & ":all=1", "atrim=start=" & Nb(-s) & ",asetpts=PTS-STARTPTS"))
             Case "subtitle", "showframenumber"
                 ' Texte incrusté (drawtext) ; align comme le pavé numérique : 7 8 9 en haut, 1 2 3 en bas.
                 Dim sub_ As Boolean = n = "subtitle"
                 Dim al As Integer = CInt(Arg(If(sub_, 9, -1), "align", 7.0)), sz As Double = CDbl(Arg(If(sub_, 6, 5), "size", If(sub_, 18.0, 24.0)))
                 Dim x As Object = Arg(If(sub_, 1, 2), "x"), y As Object = Arg(If(sub_, 2, 3), "y")
-                Dim px As String = If(x IsNot Nothing, F(CDbl(x)), If(al Mod 3 = 1, "8", If(al Mod 3 = 2, "(w-text_w)/2", "w-text_w-8")))
-                Dim py As String = If(y IsNot Nothing, F(CDbl(y)), If(al >= 7, "4", If(al >= 4, "(h-text_h)/2", "h-text_h-4")))
+                Dim px As String = If(x IsNot Nothing, Nb(CDbl(x)), If(al Mod 3 = 1, "8", If(al Mod 3 = 2, "(w-text_w)/2", "w-text_w-8")))
+                Dim py As String = If(y IsNot Nothing, Nb(CDbl(y)), If(al >= 7, "4", If(al >= 4, "(h-text_h)/2", "h-text_h-4")))
                 ntexte += 1
                 Dim tf As String = Dossier() & "/texte" & ntexte & ".txt"
                 File.WriteAllText(tf, If(sub_, CStr(Arg(0, "text")), "%{frame_num}"))
                 Return c.Suite(String.Format("drawtext=font={0}:textfile={1}:expansion={2}:fontsize={3}:fontcolor=0x{4}:borderw=2:bordercolor=black:x={5}:y={6}",
-                    CStr(Arg(If(sub_, 5, 4), "font", "Arial")).Replace(":", ""), tf, If(sub_, "none", "normal"), F(sz), (CLng(Arg(If(sub_, 7, 6), "text_color", CDbl(&HFFFF00))) And &HFFFFFF).ToString("X6"), px, py), Nothing)
+                    Path.GetFileName(CStr(Arg(If(sub_, 5, 4), "font", "Arial")).Replace("\", "/")).Replace(":", ""), tf, If(sub_, "none", "normal"), Nb(sz), (CLng(Arg(If(sub_, 7, 6), "text_color", CDbl(&HFFFF00))) And &HFFFFFF).ToString("X6"), px, py), Nothing)
+            Case "showsmpte"
+                Return c.Suite("drawtext=font=Arial:timecode='00\:00\:00\:00':rate=" & Nb(c.Fps) & ":fontsize=" & Nb(CDbl(Arg(-1, "size", 24.0))) & ":fontcolor=0xFFFF00:borderw=2:bordercolor=black:x=(w-text_w)/2:y=h-text_h-8", Nothing)
+            Case "killaudio"
+                Dim r As Clip = c.Suite(Nothing, Nothing)
+                r.HasA = False
+                Return r
             Case "getchannel", "getleftchannel", "getrightchannel"
                 Dim r As Clip = c.Suite(Nothing, "pan=mono|c0=c" & If(n = "getchannel", CInt(Arg(0, "ch")) - 1, If(n = "getleftchannel", 0, 1)))
                 r.Ch = 1
@@ -862,7 +884,7 @@ Module Plugin
                     r.Ch = r.Ins.Sum(Function(x) x.Ch)
                     r.AF = "amerge=inputs=" & r.Ins.Count
                 Else
-                    Dim w1 As String = F(CDbl(Arg(1, "clip1_factor", 0.5))), w2 As String = F(CDbl(Arg(2, "clip2_factor", 1 - CDbl(Arg(1, "clip1_factor", 0.5)))))
+                    Dim w1 As String = Nb(CDbl(Arg(1, "clip1_factor", 0.5))), w2 As String = Nb(CDbl(Arg(2, "clip2_factor", 1 - CDbl(Arg(1, "clip1_factor", 0.5)))))
                     r.AF = "amerge=inputs=2,pan=" & Canaux(c.Ch) & String.Concat(Enumerable.Range(0, c.Ch).Select(Function(i) "|c" & i & "=" & w1 & "*c" & i & "+" & w2 & "*c" & (i + c.Ch)))
                 End If
                 Return r

@@ -42,6 +42,14 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ''' <summary>Sous Mono, une valeur jamais affectée s'enregistre vide : toutes sont réaffectées avant l'enregistrement.</summary>
+        Public Overrides Sub Save()
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                Me(p.Name) = Me(p.Name)
+            Next
+            MyBase.Save()
+        End Sub
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
@@ -1036,6 +1044,30 @@ Namespace My
             End Get
             Set
                 Me("opt_options") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://downloads.example/Files/videotool.version.html")>  _
+        Public Property Update_Uri() As String
+            Get
+                Return CType(Me("Update_Uri"),String)
+            End Get
+            Set
+                Me("Update_Uri") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://downloads.example/Files/videotool.exe")>  _
+        Public Property Update_Downuri() As String
+            Get
+                Return CType(Me("Update_Downuri"),String)
+            End Get
+            Set
+                Me("Update_Downuri") = value
             End Set
         End Property
     End Class

@@ -1866,5 +1866,17 @@ Namespace My
                 Me("MakeVignette") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://updates.example/versions.ini")>  _
+        Public Property Update_Uri() As String
+            Get
+                Return CType(Me("Update_Uri"),String)
+            End Get
+            Set
+                Me("Update_Uri") = value
+            End Set
+        End Property
     End Class
 End Namespace

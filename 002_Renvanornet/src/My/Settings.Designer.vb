@@ -4,6 +4,15 @@ Option Explicit On
 
 Namespace My
     
+    Partial Friend NotInheritable Class MySettings
+        ''' <summary>Sous Mono, une valeur jamais affectée s'enregistre vide : toutes sont réaffectées avant l'enregistrement.</summary>
+        Public Overrides Sub Save()
+            For Each p As Global.System.Configuration.SettingsProperty In Properties
+                Me(p.Name) = Me(p.Name)
+            Next
+            MyBase.Save()
+        End Sub
+    End Class
 End Namespace
 
 Namespace My

@@ -1,0 +1,59 @@
+Imports System.Reflection
+Imports Renvanor.MKV
+
+''' <summary>
+''' Renvanor MKV: start (M1) and conversion (M13) through the program's own form.
+''' </summary>
+Public Class MkvTests
+    ''' <summary>
+    ''' The main form as the program starts it, shown once (Form1_Load).
+    ''' </summary>
+    Public Shared Function Principal() As Form1
+        Dim f As Form1 = Global.Renvanor.MKV.My.MyProject.Forms.Form1
+        If Not f.Visible Then f.Show() : Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Drops files on the window, as Explorer would.
+    ''' </summary>
+    Public Shared Sub Deposer(ByVal f As Form, ByVal ParamArray fichiers() As String)
+        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, fichiers), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {args})
+    End Sub
+
+    ''' <summary>
+    ''' Button2's handler (a click does nothing while the form keeps the button from taking focus).
+    ''' </summary>
+    Public Shared Sub Convertir(ByVal f As Form1)
+        GetType(Form1).GetMethod("Button2_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f.Button2, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub M1_LaFenetreSouvreAvecSesOngletsEtSonJournal()
+        Dim f As Form1 = Principal()
+        Assert.True(f.TabControl1.TabPages.Count > 5)
+        Assert.True(f.LV_Presets.Items.Count > 1)
+        Assert.True(File.Exists(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "renvanor.MKV.log")))
+        Assert.EndsWith("Plugin", get_plugin_dir())
+    End Sub
+
+    <Fact>
+    Public Sub M13_ConvertitEnMkvPuisEnMp4()
+        Dim f As Form1 = Principal()
+        Deposer(f, Videos.DeuxPistes())
+        Assert.Equal(3, f.pisteaudio.Items.Count)
+        f.PisteAudio2.SelectedIndex = 2
+        f.RadioButton1.Checked = True
+        Convertir(f)
+        Dim mkv As String = export.destination
+        Assert.True(File.Exists(mkv), mkv)
+        Dim flux As String = Outil("ffprobe", "-v error -show_entries stream=codec_type,width -of csv=p=0 """ & mkv & """")
+        Assert.Contains("video", flux)
+        Assert.Equal(2, flux.Split({"audio"}, StringSplitOptions.None).Length - 1)
+        f.RadioButton2.Checked = True
+        Convertir(f)
+        Assert.EndsWith(".mp4", export.destination)
+        Assert.True(File.Exists(export.destination))
+    End Sub
+End Class
