@@ -268,7 +268,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub SupprimerToutToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SupprimerToutToolStripMenuItem.Click, Button12.Click
-        For Each item As ListViewItem In Batch_LV.Items
+        For Each item As ListViewItem In Batch_LV.Items.Cast(Of ListViewItem).ToArray
             item.Remove()
             ' The job's working folder and its contents are deleted only when CheckBox4 is
             ' checked.

@@ -417,7 +417,7 @@ Public Module Module1
         With Form1
             If .x264_preset.Text <> "" Then o &= " --preset " & .x264_preset.Text.ToLower
             If .x264_tune.SelectedIndex > 0 Then o &= " --tune " & .x264_tune.Text.ToLower
-            If .x264_Profile.SelectedIndex > 0 Then o &= " --profile " & .x264_Profile.Text.ToLower
+            If .x264_Profile.SelectedIndex >= 0 Then o &= " --profile " & .x264_Profile.Text.ToLower
             Select Case .x264_mode.SelectedIndex
                 Case 1 : o &= " --qp " & .x264_modeQP.Value
                 Case 2 : o &= " --crf " & .x264_modeQP.Value
@@ -643,7 +643,7 @@ Public Module Module1
             cli(quote(get_ffmpeg()) & " -y -ss " & Str(pos).Trim & " -i """ & source & """ -vframes 1 -f mjpeg """ & jpg & """")
             If fileExists(jpg) Then img = Form1.loadpicture("", jpg)
         End If
-        If img IsNot Nothing Then pb.Image = img
+        If img IsNot Nothing Then pb.SizeMode = PictureBoxSizeMode.Zoom : pb.Image = img ' l'image 720x576 entière dans le cadre
     End Sub
 
     ''' <summary>Aperçu d'un script (montage) : sa première image dans pb.</summary>

@@ -33,6 +33,9 @@ Module Plugin
                 Case "tsmuxer" : Lancer(TsMuxer(a))
                 Case "quenc" : Lancer(QuEnc(a))
                 Case Else
+                    ' « -b 0 » (tampon vidéo automatique des programmes) fait boucler sans fin le mplex de Debian : on le retire.
+                    Dim ib As Integer = a.IndexOf("-b")
+                    If nom = "mplex" AndAlso ib >= 0 AndAlso ib + 1 < a.Count AndAlso a(ib + 1) = "0" Then a.RemoveRange(ib, 2)
                     a.Insert(0, nom)
                     Lancer(New List(Of List(Of String)) From {a})
             End Select

@@ -56,4 +56,20 @@ Public Class MkvTests
         Assert.EndsWith(".mp4", export.destination)
         Assert.True(File.Exists(export.destination))
     End Sub
+
+    <Fact>
+    Public Sub M13_EchapInterromptLaConversion()
+        Dim f As Form1 = Principal()
+        Deposer(f, fabrique("longue.mov", "-f lavfi -i testsrc=size=640x360:rate=25 -f lavfi -i sine -t 60 -c:v libx264 -preset ultrafast -pix_fmt yuv420p -c:a aac"))
+        f.RadioButton1.Checked = True
+        Dim t As New Timer With {.Interval = 700}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               GetType(Form1).GetMethod("Form1_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f, New KeyEventArgs(Keys.Escape)})
+                           End Sub
+        t.Start()
+        Convertir(f)
+        Assert.False(File.Exists(export.destination))
+        Assert.Equal("Erreur", f.Batch_LV.Items(f.Batch_LV.Items.Count - 1).SubItems(1).Text)
+    End Sub
 End Class
