@@ -309,7 +309,7 @@ Partial Public Class Form1
     End Sub
     Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
         If ListView2.SelectedItems.Count > 0 Then
-            For Each i As ListViewItem In ListView2.SelectedItems
+            For Each i As ListViewItem In ListView2.SelectedItems.Cast(Of ListViewItem).ToArray
                 i.Remove()
             Next
         End If

@@ -201,7 +201,7 @@ Partial Public Class Form1
         If LV_Presets.SelectedItems.Count > 0 Then
             Dim l As ListViewItem
 
-            For Each l In LV_Presets.SelectedItems
+            For Each l In LV_Presets.SelectedItems.Cast(Of ListViewItem).ToArray
                 If Not CType(l.Tag, x264opts).isinternal Then
                     l.Remove()
                 End If
@@ -252,7 +252,7 @@ Partial Public Class Form1
     Private Sub SupprimerToutToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SupprimerToutToolStripMenuItem2.Click
         Dim l As ListViewItem
 
-        For Each l In LV_Presets.Items
+        For Each l In LV_Presets.Items.Cast(Of ListViewItem).ToArray
             If Not CType(l.Tag, x264opts).isinternal Then
                 l.Remove()
             End If

@@ -35,7 +35,7 @@ Partial Public Class Form1
         ' The log file is written only outside the debugger. It is overwritten on each run, and
         ' AutoFlush keeps it current if the program stops abruptly.
         If Not System.Diagnostics.Debugger.IsAttached Then
-            _sw = New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + "\renvanor.MKV.log", False)
+            _sw = New IO.StreamWriter(IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)).FullName + "\renvanor.MKV.log", False)
             _tl = New TextWriterTraceListener(_sw)
             ' Removes the default listener so trace output goes only to the log file.
             Trace.Listeners.Clear()

@@ -79,4 +79,14 @@ Partial Public Class Form1
     End Sub
 #End Region
 
+#Region "fermeture"
+    ''' <summary>
+    ''' Mono valide tous les contrôles avant de fermer (Windows, le seul contrôle actif) : une
+    ''' largeur ou une hauteur vide et cachée ne retient pas la fenêtre.
+    ''' </summary>
+    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Not (Width_Tx.Focused Or Height_Tx.Focused) Then e.Cancel = False
+    End Sub
+#End Region
+
 End Class

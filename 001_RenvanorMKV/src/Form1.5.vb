@@ -423,7 +423,7 @@ Partial Public Class Form1
 
             If e.Modifiers = Keys.Shift Then
 
-                For Each lvm As ListViewItem In Batch_LV.Items
+                For Each lvm As ListViewItem In Batch_LV.Items.Cast(Of ListViewItem).ToArray
 
                     lvm.Remove()
 
@@ -443,7 +443,7 @@ Partial Public Class Form1
 
                 If Batch_LV.SelectedItems.Count > 0 Then
 
-                    For Each lvm As ListViewItem In Batch_LV.SelectedItems
+                    For Each lvm As ListViewItem In Batch_LV.SelectedItems.Cast(Of ListViewItem).ToArray
 
                         lvm.Remove()
 

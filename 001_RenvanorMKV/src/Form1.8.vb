@@ -108,7 +108,7 @@ Partial Public Class Form1
      ) Handles Button5.Click
 
         'btn rem les marques
-        For Each item As ListViewItem In ListView1.SelectedItems
+        For Each item As ListViewItem In ListView1.SelectedItems.Cast(Of ListViewItem).ToArray
             item.Remove()
         Next
 

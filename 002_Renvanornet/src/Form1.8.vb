@@ -164,7 +164,7 @@ Partial Public Class Form1
     ''' Effacer (menu Edition and list menu) removes the highlighted rows.
     ''' </summary>
     Private Sub EffacerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EffacerToolStripMenuItem.Click, EffacerToolStripMenuItem1.Click
-        For Each i As ListViewItem In ListView1.SelectedItems
+        For Each i As ListViewItem In ListView1.SelectedItems.Cast(Of ListViewItem).ToArray
             i.Remove()
         Next
     End Sub
