@@ -183,7 +183,7 @@ Partial Public Class Form1
 
                     End If
 
-                    _saveXml.Element("Chapters").Element("EditionEntry").Add(chapterAtom)
+                    If get_chapter_pos(ch) <> -1 Then _saveXml.Element("Chapters").Element("EditionEntry").Add(chapterAtom)
 
                 Next
 

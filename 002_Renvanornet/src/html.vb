@@ -87,7 +87,7 @@ Module html
             ' 25 fps gives 00:00:05.
             time = Format(TimeSerial(0, 0, Int((pas - 1) / Val(getinfofile(filename, "FrameRate", StreamKind.Visual)))), "HH:mm:ss")
             cli(get_ffmpeg() & " -y -i """ & filename & """ -s " & largeur & "x" & hauteur & " -vframes 1 -ss " & time & " -f mjpeg """ & output & "_" & num_image & ".jpg""")
-            PrintLine(fileid, "<IMG SRC=""" & dossier & "\" & extraire_filename(output & "_" & num_image & ".jpg", True) & """>")
+            PrintLine(fileid, "<IMG SRC=""" & dossier & IO.Path.DirectorySeparatorChar & extraire_filename(output & "_" & num_image & ".jpg", True) & """>")
             num_image = num_image + 1
         Next pas
 

@@ -43,8 +43,8 @@ Namespace DirectShowLib
                 With m.Flux(i)
                     Select Case k(3)
                         Case "codec_type" : .Type = v
-                        Case "width" : .W = CInt(v)
-                        Case "height" : .H = CInt(v)
+                        Case "width" : .W = Val(v)
+                        Case "height" : .H = Val(v)
                         Case "display_aspect_ratio" : .Dar = v
                         Case "avg_frame_rate", "r_frame_rate"
                             Dim r As String() = v.Split("/"c)

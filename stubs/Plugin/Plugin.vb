@@ -129,7 +129,8 @@ Module Plugin
     Function Envelopper(ByVal f As String, ByVal fps As String, ByVal cmds As List(Of List(Of String))) As String
         If Not Brut(f) Then Return f
         Dim r As String = Dossier() & "/r" & cmds.Count & ".mkv"
-        cmds.Add(New List(Of String) From {"mkvmerge", "-q", "-o", r, "--default-duration", "0:" & If(fps = "", "25", fps) & "fps", f})
+        ' Sans fps : la cadence du flux (VUI, en-tête de séquence), 25 s'il n'en dit rien, comme MP4Box.
+        cmds.Add(New List(Of String)(If(fps = "", {"mkvmerge", "-q", "-o", r, f}, {"mkvmerge", "-q", "-o", r, "--default-duration", "0:" & fps & "fps", f})))
         Return r
     End Function
 
@@ -721,7 +722,7 @@ Module Plugin
     End Function
 
     ' Ouvre un fichier source comme entrée ffmpeg ; piste = rang absolu du flux son (FFAudioSource).
-    Function Source(ByVal f As String, ByVal video As Boolean, ByVal audio As Boolean, Optional ByVal fps As Object = Nothing, Optional ByVal piste As Object = Nothing, Optional ByVal io As String() = Nothing) As Clip
+    Function Source(ByVal f As String, ByVal video As Boolean, ByVal audio As Boolean, Optional ByVal fps As Object = Nothing, Optional ByVal piste As Object = Nothing, Optional ByVal io As String() = Nothing, Optional ByVal etiq As Boolean = False) As Clip
         f = CheminAvs(f)
         Dim k As Integer = entrees.LongCount(Function(x) x = "-i")
         entrees.AddRange(If(io, {})) : entrees.AddRange({"-i", f})
@@ -742,9 +743,10 @@ Module Plugin
         Next
         If c.SV Is Nothing AndAlso c.SA Is Nothing Then Throw New Exception(f & " : aucun flux lisible")
         c.HasV = c.SV IsNot Nothing : c.HasA = c.SA IsNot Nothing
-        If fps IsNot Nothing Then c.Fps = CDbl(fps)
+        ' etiq (DirectShowSource sans convertfps=true) : fps= ne fait que renommer la cadence, mêmes images, même son.
         c.Frames = du * c.Fps
-        Return c.Suite("setsar=1" & If(fps IsNot Nothing, ",fps=" & Nb(CDbl(fps)), ""), Nothing)
+        If fps IsNot Nothing Then c.Fps = CDbl(fps) : If Not etiq Then c.Frames = du * c.Fps
+        Return c.Suite("setsar=1" & If(fps IsNot Nothing, If(etiq, ",setpts=N/(" & Nb(CDbl(fps)) & "*TB)", "") & ",fps=" & Nb(CDbl(fps)), ""), Nothing)
     End Function
 
     ' Fonction du script (function Nom(clip c, ...) { ... }).
@@ -787,7 +789,7 @@ Module Plugin
                 T = sT : p = sp
                 Return Var("last")
             Case "directshowsource", "avisource", "avifilesource", "opendmlsource", "ffmpegsource2"
-                Return Source(CStr(Arg(0, "file")), CBool(Arg(-1, "video", True)), CBool(Arg(-1, "audio", True)), Arg(-1, "fps"))
+                Return Source(CStr(Arg(0, "file")), CBool(Arg(-1, "video", True)), CBool(Arg(-1, "audio", True)), Arg(-1, "fps"), , , Not CBool(Arg(-1, "convertfps", False)))
             Case "ffvideosource", "mpeg2source", "avcsource", "dgsource"
                 Dim f As String = CheminAvs(CStr(Arg(0, "source")))
                 If f.ToLower().EndsWith(".d2v") OrElse f.ToLower().EndsWith(".dga") Then
@@ -823,7 +825,7 @@ Module Plugin
                 Dim a As Integer = CInt(Arg(0, "first_frame")), b As Integer = CInt(Arg(1, "last_frame", 0.0))
                 If b < 0 Then b = a - b - 1
                 Dim r As Clip = c.Suite("trim=start_frame=" & a & If(b > 0, ":end_frame=" & (b + 1), "") & ",setpts=PTS-STARTPTS",
-                    "atrim=start=" & Nb(a / c.Fps) & If(b > 0, ":end=" & Nb((b + 1) / c.Fps), "") & ",asetpts=PTS-STARTPTS")
+                    If(b > 0, "apad,", "") & "atrim=start=" & Nb(a / c.Fps) & If(b > 0, ":end=" & Nb((b + 1) / c.Fps), "") & ",asetpts=PTS-STARTPTS")
                 r.Frames = If(b > 0, b - a + 1, c.Frames - a)
                 Return r
             Case "crop"

@@ -33,10 +33,6 @@ Public Class NetEncodeTests
         Return String.Join("|", l.Select(Function(x) x.Trim.TrimEnd(","c)).Where(Function(x) x <> "").Distinct())
     End Function
 
-    Private Shared Function Duree(ByVal f As String) As Double
-        Return Double.Parse(Videos.Outil("ffprobe", "-v error -select_streams v -count_packets -show_entries stream=nb_read_packets -of csv=p=0 """ & f & """").Trim, Globalization.CultureInfo.InvariantCulture) / 25
-    End Function
-
     <Fact>
     Public Sub N8_JoindreAvecFfmpegFaitUnFichierDesDeuxClips()
         Dim f As Form1 = Fenetre()
@@ -46,7 +42,11 @@ Public Class NetEncodeTests
         Dim avs As String = joindre.joindre_cmd(f.ListView1, 320, 240, 25, 44100, 2, "YV12", "")
         shell_ffmpeg(make_ffmpeg(avs, dest, avs).TrimStart(" "c), dest)
         Assert.Matches("^\w+,video,320,240\|\w+,audio$", Flux(dest))
-        Assert.InRange(Duree(dest), 2.9, 3.5)
+        ' DirectShowSource(fps=25) renomme la cadence (AviSynth) : les 30 images du clip à 30 i/s durent
+        ' 1,2 s, soit 3,2 s en tout, et le son dure autant.
+        Dim d = Videos.Outil("ffprobe", "-v error -show_entries stream=duration -of csv=p=0 """ & dest & """").Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(x) Val(x)).ToArray()
+        Assert.InRange(d(0), 3.15, 3.25)
+        Assert.InRange(d(1), d(0) - 0.05, d(0) + 0.05)
         ' Sans licence, le filigrane est dans le script.
         Assert.Contains("film = Subtitle(film, """ & Application.ProductName, File.ReadAllText(avs))
     End Sub
@@ -88,6 +88,8 @@ Public Class NetEncodeTests
             Assert.Equal("h264,video,640,480|aac,audio", Flux(mp4))
             ' Le profil baseline choisi (index 0) est bien demandé à x264.
             Assert.Contains("Baseline", Videos.Outil("ffprobe", "-v error -show_entries stream=profile -of csv=p=0 """ & mp4 & """"))
+            ' MP4Box sans -fps garde la cadence écrite par x264 : 25 puis 30 i/s.
+            Assert.StartsWith(If(l.Index = 0, "25/1", "30/1"), Videos.Outil("ffprobe", "-v error -select_streams v -show_entries stream=r_frame_rate -of csv=p=0 """ & mp4 & """"))
         Next
     End Sub
 

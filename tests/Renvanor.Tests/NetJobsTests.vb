@@ -245,7 +245,8 @@ Public Class NetJobsTests
                 Dim images As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(texte, "<IMG SRC=""([^""]+)"">")
                 Assert.Equal(n, images.Count)
                 For Each m As System.Text.RegularExpressions.Match In images
-                    Dim i As String = m.Groups(1).Value.Replace("\", "/")
+                    ' Le navigateur lit le chemin tel quel : séparateur du système.
+                    Dim i As String = m.Groups(1).Value
                     Assert.StartsWith(Path.Combine(d, "index" & n) & "/", i)
                     Using im As Image = Image.FromFile(i)
                         Assert.True(Couleurs(im) > 4, i)
