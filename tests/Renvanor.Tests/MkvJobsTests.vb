@@ -160,14 +160,15 @@ Public Class MkvJobsTests
         Onglet(f, f.TabPage10)
         f.ListView2.Items.Clear()
         f.ChapterTextBox1.Text = "2"
-        f.GénérerToolStripMenuItem.PerformClick()   ' le dernier tombe à la fin, hors de la plage
+        f.GénérerToolStripMenuItem.PerformClick()
+        f.ListView2.Items.Add("hors").Tag = New Chapitre("hors", export.duration_s + 60.0, export.duration_s + 60.0)
         f.maj_export()
         export.type_fichier = outmode.matroska
         Dim dedans As Integer = f.ListView2.Items.Cast(Of ListViewItem).Count(Function(i) f.get_chapter_pos(i.Tag) <> -1)
         Dim xml As String = File.ReadAllText(f.xml_chapter(export))
         Dim n As Integer = f.ListView2.Items.Count
         f.ListView2.Items.Clear()
-        Assert.InRange(dedans, 1, n - 1)
+        Assert.Equal(n - 1, dedans)
         Assert.Equal(dedans, (xml.Length - xml.Replace("<ChapterAtom>", "").Length) \ "<ChapterAtom>".Length)
     End Sub
 
