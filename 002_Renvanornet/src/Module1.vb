@@ -644,6 +644,13 @@ Public Module Module1
             If fileExists(jpg) Then img = Form1.loadpicture("", jpg)
         End If
         If img IsNot Nothing Then pb.SizeMode = PictureBoxSizeMode.Zoom : pb.Image = img ' l'image 720x576 entière dans le cadre
+        ' Le lecteur sous l'image : le curseur, en images du clip, déplace la position de ce graphe.
+        If fiche IsNot Nothing Then
+            Form1.fg = New QuartzTypeLib.FilgraphManager
+            Form1.fg.RenderFile(source)
+            Form1.mp = Form1.fg : Form1.bs = Form1.fg
+            Form1.TrackBar1.Maximum = Math.Max(fiche.duree, 1)
+        End If
     End Sub
 
     ''' <summary>Aperçu d'un script (montage) : sa première image dans pb.</summary>

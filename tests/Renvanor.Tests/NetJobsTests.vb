@@ -180,8 +180,10 @@ Public Class NetJobsTests
         Assert.StartsWith("25", f.InfoLbl9.Text)
         Assert.Equal("AAC", f.InfoLbl11.Text)
         Assert.True(Couleurs(f.PictureBox1.Image) > 4)
-        f.TrackBar1.Value = 5
-        Assert.Equal(5, f.TrackBar1.Value)
+        ' Le curseur du lecteur place le graphe du clip à l'image 50, soit 2 s à 25 i/s.
+        f.TrackBar1.Value = 50
+        GetType(Form1).GetMethod("TrackBar1_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f.TrackBar1, EventArgs.Empty})
+        Assert.Equal(2.0, f.mp.CurrentPosition, 2)
     End Sub
 
     <Fact>
