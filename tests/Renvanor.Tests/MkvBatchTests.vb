@@ -42,7 +42,7 @@ Public Class MkvBatchTests
     <Fact>
     Public Sub M14_DestinationTapeeDossierChoisiEtConteneur()
         Dim f As Form1 = MkvTests.Principal()
-        Modales(Sub() MkvTests.Deposer(f, Videos.DeuxPistes()))
+        Modales(Sub() Deposer(f, Videos.DeuxPistes()))
         Dim source As String = Path.GetDirectoryName(export.sourcefile)
         Dim tb As TextBox = f.Destination_TB
         ' Un nom seul va dans le dossier de la source, avec l'extension du conteneur.
@@ -112,23 +112,15 @@ Public Class MkvBatchTests
         Using fs As Stream = File.Create(liste)
             Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New List(Of routine.fileexport) From {export})
         End Using
-        Modales(Sub() MkvTests.Deposer(f, liste))
+        Modales(Sub() Deposer(f, liste))
         Assert.Equal(2, f.Batch_LV.Items.Count)
         f.Button12.PerformClick()
         Assert.Equal(0, f.Batch_LV.Items.Count)
     End Sub
-
-    ''' <summary>
-    ''' Appelle un gestionnaire privé de Form1, comme le fait son contrôle.
-    ''' </summary>
-    Private Shared Sub Appel(ByVal f As Form1, ByVal nom As String)
-        GetType(Form1).GetMethod(nom, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f, EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub M16_ProjetEnregistreEtRouvert()
         Dim f As Form1 = MkvTests.Principal()
-        Modales(Sub() MkvTests.Deposer(f, Videos.DeuxPistes()))
+        Modales(Sub() Deposer(f, Videos.DeuxPistes()))
         f.RadioButton2.Checked = True
         f.DebitBitrate.Text = "2345"
         ' Ce que Button7 écrit sous sa boîte de dialogue.
@@ -139,7 +131,7 @@ Public Class MkvBatchTests
         End Using
         f.RadioButton1.Checked = True
         f.DebitBitrate.Text = "1500"
-        Modales(Sub() MkvTests.Deposer(f, projet))
+        Modales(Sub() Deposer(f, projet))
         Assert.True(f.RadioButton2.Checked)
         Assert.Equal("2345", f.DebitBitrate.Text)
         f.RadioButton1.Checked = True
@@ -148,7 +140,7 @@ Public Class MkvBatchTests
     <Fact>
     Public Sub M17_PrereglagesMemorisesAppliquesEtRelus()
         Dim f As Form1 = MkvTests.Principal()
-        Modales(Sub() MkvTests.Deposer(f, Videos.DeuxPistes()))
+        Modales(Sub() Deposer(f, Videos.DeuxPistes()))
         f.TabControl1.SelectedTab = f.TabPage1
         Application.DoEvents()
         Dim lv As ListView = f.LV_Presets
@@ -189,7 +181,7 @@ Public Class MkvBatchTests
     <Fact>
     Public Sub M18_TailleEtDebitSeRepondent()
         MkvTests.Principal()
-        Modales(Sub() MkvTests.Deposer(MkvTests.Principal(), Videos.DeuxPistes()))
+        Modales(Sub() Deposer(MkvTests.Principal(), Videos.DeuxPistes()))
         Using c As New calc_debit
             c.lvi = export
             c.debit_audio = 128
@@ -210,7 +202,7 @@ Public Class MkvBatchTests
     <Fact>
     Public Sub M19_ImageCaptureeEstLaVraieImage()
         Dim f As Form1 = MkvTests.Principal()
-        Modales(Sub() MkvTests.Deposer(f, Videos.DeuxPistes()))
+        Modales(Sub() Deposer(f, Videos.DeuxPistes()))
         ' Ce que "Capturer l'image" enregistre sous sa boîte de dialogue : l'image au temps donné.
         Using b As Drawing.Bitmap = framegrabber.grab(export.sourcefile, export.v_Width, export.v_Height, 1.0)
             Assert.Equal(320, b.Width)
@@ -265,11 +257,11 @@ Public Class MkvBatchTests
         Using d As New Dialog1
             d.TextBox1.Text = "essai"
             d.TextBox2.Text = "0000-0000"
-            Assert.Single(Modales(Sub() GetType(Dialog1).GetMethod("OK_Button_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(d, New Object() {d.OK_Button, EventArgs.Empty})))
+            Assert.Single(Modales(Sub() Appel(d, "OK_Button_Click", d.OK_Button)))
         End Using
         Assert.Equal("", Global.Renvanor.MKV.My.MySettingsProperty.Settings.Serial)
         Assert.Contains("démonstration", f.TextBoxDescription.Text)
-        Modales(Sub() MkvTests.Deposer(f, Videos.DeuxPistes()))
+        Modales(Sub() Deposer(f, Videos.DeuxPistes()))
         Assert.Contains("drawtext", f.insert_demo(export))
         Assert.DoesNotContain(f.TabPage11, f.TabControl1.TabPages.Cast(Of TabPage))
     End Sub

@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
 Imports Renvanor.MKV
 
 ''' <summary>
@@ -15,15 +14,11 @@ Public Class MkvJobsTests
     Private Shared Function Charge() As Form1
         Dim f As Form1 = MkvTests.Principal()
         If importe Is Nothing OrElse export Is Nothing OrElse export.sourcefile <> Videos.Boite() Then
-            MkvTests.Deposer(f, Videos.Boite())
+            Deposer(f, Videos.Boite())
             importe = f
         End If
         Return f
     End Function
-
-    Private Shared Sub Appel(ByVal f As Form1, ByVal nom As String, Optional ByVal sender As Object = Nothing, Optional ByVal e As EventArgs = Nothing)
-        GetType(Form1).GetMethod(nom, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {If(sender, f), If(e, EventArgs.Empty)})
-    End Sub
 
     ''' <summary>
     ''' Brings a tab forward, as a click on it does: its lists get their window, hence a selection.
@@ -207,7 +202,7 @@ Public Class MkvJobsTests
         File.WriteAllText(srt, "1" & vbCrLf & "00:00:01,000 --> 00:00:02,000" & vbCrLf & "Bonjour" & vbCrLf & vbCrLf)
         Dim mkv As String = Videos.fabrique("soustitres.mkv", "-i """ & Videos.Boite() & """ -i """ & srt & """ -map 0 -map 1 -c copy -c:s srt")
         Dim f As Form1 = MkvTests.Principal()
-        MkvTests.Deposer(f, mkv)
+        Deposer(f, mkv)
         Onglet(f, f.TabPage9)
         Assert.Equal(1, f.PisteSubtitle_CLB.Items.Count)
         f.PisteSubtitle_CLB.SelectedIndex = 0

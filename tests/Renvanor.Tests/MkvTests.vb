@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Renvanor.MKV
 
 ''' <summary>
@@ -13,20 +12,11 @@ Public Class MkvTests
         If Not f.Visible Then f.Show() : Application.DoEvents()
         Return f
     End Function
-
-    ''' <summary>
-    ''' Drops files on the window, as Explorer would.
-    ''' </summary>
-    Public Shared Sub Deposer(ByVal f As Form, ByVal ParamArray fichiers() As String)
-        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, fichiers), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {args})
-    End Sub
-
     ''' <summary>
     ''' Button2's handler (a click does nothing while the form keeps the button from taking focus).
     ''' </summary>
     Public Shared Sub Convertir(ByVal f As Form1)
-        GetType(Form1).GetMethod("Button2_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f.Button2, EventArgs.Empty})
+        Appel(f, "Button2_Click", f.Button2)
     End Sub
 
     <Fact>
@@ -65,7 +55,7 @@ Public Class MkvTests
         Dim t As New Timer With {.Interval = 700}
         AddHandler t.Tick, Sub()
                                t.Stop()
-                               GetType(Form1).GetMethod("Form1_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f, New KeyEventArgs(Keys.Escape)})
+                               Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.Escape))
                            End Sub
         t.Start()
         Convertir(f)

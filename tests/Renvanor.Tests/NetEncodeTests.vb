@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Renvanor.net
 Imports Renvanor.net.Module1
 
@@ -21,12 +20,6 @@ Public Class NetEncodeTests
         Next
         Return f
     End Function
-
-    ''' <summary>Le gestionnaire d'un contrôle, appelé comme par un clic.</summary>
-    Private Shared Sub Clic(ByVal o As Object, ByVal nom As String)
-        o.GetType().GetMethod(nom, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, {Nothing, EventArgs.Empty})
-    End Sub
-
     ''' <summary>Flux (type:codec[:largeur x hauteur]) et durée du fichier, lus par ffprobe.</summary>
     Private Shared Function Flux(ByVal f As String) As String
         Dim l = Videos.Outil("ffprobe", "-v error -show_entries stream=codec_type,codec_name,width,height -of csv=p=0 """ & f & """").Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
@@ -82,7 +75,7 @@ Public Class NetEncodeTests
         f.x264_Profile.SelectedIndex = 0
         f.x264_mode.SelectedIndex = 0
         f.x264_VideoBitrate.Text = "400"
-        Clic(f, "bt_Convert_x264_Click")
+        Appel(f, "bt_Convert_x264_Click")
         For Each l As ListViewItem In f.ListView1.Items
             Dim mp4 As String = Path.ChangeExtension(l.SubItems(2).Text, ".mp4")
             Assert.Equal("h264,video,640,480|aac,audio", Flux(mp4))
@@ -98,7 +91,7 @@ Public Class NetEncodeTests
         Dim f As Form1 = Fenetre()
         f.PathDest.Text = sortie
         f.QuEnc_Dimension.Text = "VCD"
-        Clic(f, "GoQuenc_Click")
+        Appel(f, "GoQuenc_Click")
         Dim mpg As String = make_filename(f.ListView1.Items(0).SubItems(1).Text, "", f.PathDest.Text, f.mask_file.Text, "mpg")
         Assert.Equal("mpeg1video,video,352,288|mp2,audio", Flux(mpg))
         Assert.Equal("mpeg1video,video,352,240|mp2,audio", Flux(make_filename(f.ListView1.Items(1).SubItems(1).Text, "", f.PathDest.Text, f.mask_file.Text, "mpg")))
@@ -108,7 +101,7 @@ Public Class NetEncodeTests
     Public Sub N12_ConvertirDirectShowPasseSansErreur()
         Dim f As Form1 = Fenetre()
         Assert.True(f.DS_Video_Codec.Items.Count > 0)
-        Clic(f, "Button17_Click")
+        Appel(f, "Button17_Click")
         Assert.False(File.Exists(f.ListView1.Items(0).SubItems(2).Text))
         Assert.True(f.Enabled)
     End Sub
@@ -129,7 +122,7 @@ Public Class NetEncodeTests
             f.TextBox1.Text = video
             f.TextBox2.Text = audio
             f.TextBox3.Text = dest
-            Clic(f, "Button3_Click")
+            Appel(f, "Button3_Click")
         End Using
         Assert.Equal(attendu, Flux(dest))
     End Sub

@@ -102,8 +102,7 @@ Public Class NetJobsTests
     <Fact>
     Public Sub N2_UnFichierDeposeDonneUneLigneCocheeAvecVignetteEtFiche()
         Dim f As Form1 = Fenetre(), clip As String = Videos.DeuxPistes()
-        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {clip}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.ListView1, New Object() {args})
+        Deposer(f.ListView1, clip)
         Dim l As ListViewItem = f.ListView1.Items(0)
         Assert.True(l.Checked)
         Assert.Equal(mask_colonne(R.Mask_Colonne, clip), l.Text)
@@ -182,7 +181,7 @@ Public Class NetJobsTests
         Assert.True(Couleurs(f.PictureBox1.Image) > 4)
         ' Le curseur du lecteur place le graphe du clip à l'image 50, soit 2 s à 25 i/s.
         f.TrackBar1.Value = 50
-        GetType(Form1).GetMethod("TrackBar1_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {f.TrackBar1, EventArgs.Empty})
+        Gestionnaires.Appel(f, "TrackBar1_Scroll", f.TrackBar1)
         Assert.Equal(2.0, f.mp.CurrentPosition, 2)
     End Sub
 
