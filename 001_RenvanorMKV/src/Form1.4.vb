@@ -146,7 +146,7 @@ Partial Public Class Form1
 
                         lvi.Tag = fe
                         lvi.SubItems.Add("en attente")
-
+                        lvi.SubItems.Add(Path.GetFileNameWithoutExtension(fe.destination))
                         lvi.SubItems.Add(String.Format("{0} / {1} ({2}x{3}) / {4}", fe.p_Format, fe.v_Format, fe.v_Width, fe.v_Height, fe.a_Format))
                         lvi.ImageKey = fe.ToString
 
@@ -183,7 +183,7 @@ Partial Public Class Form1
 
                         lvi.Tag = ofe
                         lvi.SubItems.Add("en attente")
-
+                        lvi.SubItems.Add(Path.GetFileNameWithoutExtension(ofe.destination))
                         lvi.SubItems.Add(String.Format("{0} / {1} ({2}x{3}) / {4}", ofe.p_Format, ofe.v_Format, ofe.v_Width, ofe.v_Height, ofe.a_Format))
                         lvi.ImageKey = ofe.ToString
 

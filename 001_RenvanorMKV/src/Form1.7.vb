@@ -252,7 +252,7 @@ Partial Public Class Form1
                 If DebitAudio.SelectedIndex < 1 Then
                     ' Index 0 or no selection takes the source track's bitrate divided by 1000,
                     ' e.g. 192000 gives 192.
-                    calc_debit.debit_audio = export.audiotrack(export.IDtoOrder(export.astream)).bitrate / 1000
+                    calc_debit.debit_audio = export.audiotrack.Find(Function(t) Val(t.id) = export.astream).bitrate / 1000
 
                 Else
                     calc_debit.debit_audio = Val(DebitAudio.Text)
@@ -261,7 +261,7 @@ Partial Public Class Form1
 
             If export.astream2 > -1 Then
                 If DebitAudio2.SelectedIndex < 1 Then
-                    calc_debit.debit_audio2 = export.audiotrack(export.IDtoOrder(export.astream2)).bitrate / 1000
+                    calc_debit.debit_audio2 = export.audiotrack.Find(Function(t) Val(t.id) = export.astream2).bitrate / 1000
                 Else
                     calc_debit.debit_audio2 = Val(DebitAudio2.Text)
                 End If

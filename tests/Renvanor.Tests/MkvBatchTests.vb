@@ -87,6 +87,7 @@ Public Class MkvBatchTests
         ' Déposé sur la liste : une ligne en attente ; Ajouter met à jour ce même travail.
         Modales(Sub() Evenement(f.Batch_LV, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {Videos.DeuxPistes()}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)))
         Assert.Equal(1, f.Batch_LV.Items.Count)
+        Assert.Equal(Path.GetFileNameWithoutExtension(export.destination), f.Batch_LV.Items(0).SubItems(2).Text)
         f.Button8.PerformClick()
         Assert.Equal(1, f.Batch_LV.Items.Count)
         f.Batch_LV.Items(0).Selected = True
@@ -180,8 +181,13 @@ Public Class MkvBatchTests
 
     <Fact>
     Public Sub M18_TailleEtDebitSeRepondent()
-        MkvTests.Principal()
-        Modales(Sub() Deposer(MkvTests.Principal(), Videos.DeuxPistes()))
+        Dim f As Form1 = MkvTests.Principal()
+        Modales(Sub() Deposer(f, Videos.Boite()))
+        ' Débit audio « Auto » : la calculatrice reçoit celui de la piste source.
+        f.DebitMode.SelectedIndex = 0
+        f.DebitAudio.SelectedIndex = 0
+        Modales(Sub() Appel(f, "LinkLabel1_LinkClicked", f.LinkLabel1, New LinkLabelLinkClickedEventArgs(Nothing)))
+        Assert.Equal(CLng(Val(export.audiotrack(0).bitrate) / 1000), Global.Renvanor.MKV.My.MyProject.Forms.calc_debit.debit_audio)
         Using c As New calc_debit
             c.lvi = export
             c.debit_audio = 128
