@@ -1,4 +1,5 @@
 Imports DirectShowLib
+Imports Microsoft.Win32
 
 ''' <summary>
 ''' Outils de construction et de trace des graphes DirectShow, utilisés par DShow et framegrabber.
@@ -31,10 +32,19 @@ Public Module FilterGraphTools
     End Function
 
     ''' <summary>
-    ''' Ajoute le filtre de la catégorie qui porte ce nom. Aucun filtre n'est inscrit par nom
-    ''' (DsDevice ne nomme que des compresseurs, sans filtre derrière) : rend Nothing.
+    ''' Ajoute au graphe, sous ce nom, le filtre de la catégorie qui porte ce nom ; Nothing s'il n'y
+    ''' en a pas.
     ''' </summary>
     Public Function AddFilterByName(ByVal graph As IFilterGraph, ByVal deviceCat As Guid, ByVal friendlyName As String) As IBaseFilter
+        For Each d As DsDevice In DsDevice.GetDevicesOfCat(deviceCat)
+            If d.Name = friendlyName Then
+                Dim o As Object = Nothing
+                d.Mon.BindToObject(Nothing, Nothing, GetType(IBaseFilter).GUID, o)
+                Dim filter As IBaseFilter = CType(o, IBaseFilter)
+                DsError.ThrowExceptionForHR(graph.AddFilter(filter, friendlyName))
+                Return filter
+            End If
+        Next
         Return Nothing
     End Function
 
@@ -95,10 +105,29 @@ Public Module FilterGraphTools
     End Function
 
     ''' <summary>
-    ''' Nom du séparateur qui lit le média de cette broche. Aucun séparateur n'est inscrit : rend "".
+    ''' Nom du filtre que le système inscrit pour lire un des types de la broche pinName :
+    ''' HKCR\Media Type\{majeur}\{sous-type}, valeur "Source Filter" (un CLSID), dont le nom est la
+    ''' valeur par défaut de HKCR\CLSID\{ce CLSID}. "" sans broche, type ni filtre inscrit (sous Mono,
+    ''' le registre émulé est vide).
     ''' </summary>
     Public Function FindFilter_media(ByVal filter As IBaseFilter, ByVal pinName As String) As String
-        Return ""
+        Dim pin As IPin = If(FindPin(filter, PinDirection.Output, pinName), FindPin(filter, PinDirection.Input, pinName))
+        Dim e As IEnumMediaTypes = Nothing
+        Dim mt(0) As AMMediaType
+        Dim nom As String = ""
+        If pin Is Nothing OrElse pin.EnumMediaTypes(e) <> 0 Then Return ""
+        While nom = "" AndAlso e.Next(1, mt, IntPtr.Zero) = 0
+            Using k As RegistryKey = Registry.ClassesRoot.OpenSubKey("Media Type\" & mt(0).majorType.ToString("B") & "\" & mt(0).subType.ToString("B"))
+                Dim clsid As String = If(k Is Nothing, "", TryCast(k.GetValue("Source Filter"), String))
+                If clsid <> "" Then
+                    Using c As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\" & clsid)
+                        If c IsNot Nothing Then nom = If(TryCast(c.GetValue(""), String), "")
+                    End Using
+                End If
+            End Using
+            DsUtils.FreeAMMediaType(mt(0))
+        End While
+        Return nom
     End Function
 
 End Module

@@ -326,6 +326,19 @@ Namespace DirectShowLib
             pInfo = New PinInfo With {.filter = F, .dir = Sens, .name = Nom}
             Return 0
         End Function
+        Public Function EnumMediaTypes(ByRef ppEnum As IEnumMediaTypes) As Integer Implements IPin.EnumMediaTypes
+            ppEnum = New TypesBroche
+            Return 0
+        End Function
+    End Class
+
+    ''' <summary>Types proposés par une broche : aucun, aucun échantillon ne circule.</summary>
+    Friend Class TypesBroche
+        Implements IEnumMediaTypes
+        Public Function [Next](ByVal cMediaTypes As Integer, ByVal ppMediaTypes As AMMediaType(), ByVal pcFetched As IntPtr) As Integer Implements IEnumMediaTypes.Next
+            If pcFetched <> IntPtr.Zero Then Marshal.WriteInt32(pcFetched, 0)
+            Return 1 ' S_FALSE
+        End Function
     End Class
 
     Friend Class Source

@@ -5,6 +5,11 @@ Namespace DirectShowLib
 
     Public Interface IPin
         Function QueryPinInfo(ByRef pInfo As PinInfo) As Integer
+        Function EnumMediaTypes(ByRef ppEnum As IEnumMediaTypes) As Integer
+    End Interface
+
+    Public Interface IEnumMediaTypes
+        Function [Next](ByVal cMediaTypes As Integer, ByVal ppMediaTypes As AMMediaType(), ByVal pcFetched As IntPtr) As Integer
     End Interface
 
     Public Interface IBaseFilter
