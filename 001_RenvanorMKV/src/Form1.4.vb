@@ -126,8 +126,6 @@ Partial Public Class Form1
                 If InStr(".avi.mpg.mts.wmv.mod.tod.m2t.dv.flv.vob.mp4.mov.mkv.ts", x.ToLower) <> 0 Then
 
                     Dim fe As fileexport = New fileexport(sSource)
-                    ' Comme Button1 : un fichier sans piste vidéo ou audio est refusé avec son message.
-                    If fe.videotrack.Count < 1 Or fe.audiotrack.Count < 1 Then MsgBox(IIf(fe.videotrack.Count < 1, "Le fichier ne comporte aucune piste vidéo", "Le fichier ne comporte aucune piste audio") + vbCrLf + "Importation impossible", MsgBoxStyle.Critical, "Erreur") : Continue For
 
                     If fe IsNot Nothing Then
                         With fe
@@ -147,6 +145,7 @@ Partial Public Class Form1
                         lvi.Tag = fe
                         lvi.SubItems.Add("en attente")
                         lvi.SubItems.Add(Path.GetFileNameWithoutExtension(fe.destination))
+
                         lvi.SubItems.Add(String.Format("{0} / {1} ({2}x{3}) / {4}", fe.p_Format, fe.v_Format, fe.v_Width, fe.v_Height, fe.a_Format))
                         lvi.ImageKey = fe.ToString
 
@@ -184,6 +183,7 @@ Partial Public Class Form1
                         lvi.Tag = ofe
                         lvi.SubItems.Add("en attente")
                         lvi.SubItems.Add(Path.GetFileNameWithoutExtension(ofe.destination))
+
                         lvi.SubItems.Add(String.Format("{0} / {1} ({2}x{3}) / {4}", ofe.p_Format, ofe.v_Format, ofe.v_Width, ofe.v_Height, ofe.a_Format))
                         lvi.ImageKey = ofe.ToString
 

@@ -71,7 +71,7 @@ Partial Public Class Form1
                     Dim F2 As New FileInfo(GetTempDir_Windows() & "image.jpg")
                     ' A missing or empty frame file means ffmpeg failed, and the DirectShow
                     ' capture below is tried instead.
-                    If F2.Exists = True And F2.Length <> 0 Then
+                    If F2.Exists = True AndAlso F2.Length <> 0 Then
                         Try
                             Dim imagevignette As Bitmap
                             imagevignette = loadpicture(filename, GetTempDir_Windows() & "image.jpg")

@@ -643,7 +643,7 @@ Public Module Module1
             cli(quote(get_ffmpeg()) & " -y -ss " & Str(pos).Trim & " -i """ & source & """ -vframes 1 -f mjpeg """ & jpg & """")
             If fileExists(jpg) Then img = Form1.loadpicture("", jpg)
         End If
-        If img IsNot Nothing Then pb.SizeMode = PictureBoxSizeMode.Zoom : pb.Image = img ' l'image 720x576 entière dans le cadre
+        If img IsNot Nothing Then pb.Image = img
         ' Le lecteur sous l'image : le curseur, en images du clip, déplace la position de ce graphe.
         If fiche IsNot Nothing Then
             Form1.fg = New QuartzTypeLib.FilgraphManager

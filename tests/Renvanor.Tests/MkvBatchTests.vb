@@ -18,16 +18,16 @@ Public Class MkvBatchTests
     End Sub
 
     ''' <summary>
-    ''' Exécute une étape qui ouvre des fenêtres modales et ferme chacune dès qu'elle s'affiche ;
-    ''' renvoie le type et le texte de chacune.
+    ''' Exécute une étape qui ouvre des fenêtres modales et ferme chacune dès qu'elle s'affiche (avec
+    ''' la réponse donnée) ; renvoie le type et le texte de chacune.
     ''' </summary>
-    Private Shared Function Modales(ByVal etape As Action) As List(Of String)
+    Private Shared Function Modales(ByVal etape As Action, Optional ByVal reponse As DialogResult = DialogResult.Cancel) As List(Of String)
         Dim vues As New List(Of String)
         Dim avant As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick, Sub()
                                For Each fm As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                   If Not avant.Contains(fm) AndAlso fm.Visible Then vues.Add(fm.GetType.Name & ":" & fm.Text) : fm.Close()
+                                   If Not avant.Contains(fm) AndAlso fm.Visible Then vues.Add(fm.GetType.Name & ":" & fm.Text) : fm.DialogResult = reponse : fm.Close()
                                Next
                            End Sub
         t.Start()
@@ -273,6 +273,23 @@ Public Class MkvBatchTests
     End Sub
 
     <Fact>
+    Public Sub M22_CtrlMajDoubleClicSurLeLogoReinitialiseLesPreferences()
+        Dim f As Form1 = MkvTests.Principal()
+        Dim reglages = Global.Renvanor.MKV.My.MySettings.Default
+        reglages.Modulo = 4
+        reglages.DebitBitrate = 1234
+        Modificateurs(Keys.Control Or Keys.Shift)
+        Try
+            Assert.Equal("MessageBoxForm:Préférences", Modales(Sub() Appel(f, "LogoPictureBox_DoubleClick", f.LogoPictureBox), DialogResult.OK).Single)
+        Finally
+            Modificateurs(Keys.None)
+        End Try
+        Assert.Equal(16, reglages.Modulo)
+        Assert.NotEqual(1234, reglages.DebitBitrate)
+        Assert.Equal(reglages.DebitBitrate.ToString, f.DebitBitrate.Text)
+    End Sub
+
+    <Fact>
     Public Sub M23_StopperDepuisLaZoneDeNotification()
         Dim f As Form1 = MkvTests.Principal()
         f.NotifyIcon1.Visible = True
@@ -299,14 +316,12 @@ Public Class MkvBatchTests
         Application.DoEvents()
         f.Button12.PerformClick()
         Modales(Sub() Evenement(f.Batch_LV, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {Videos.DeuxPistes()}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)))
-        ' Un explorer.exe du PATH qui note les dossiers qu'on lui donne.
-        Dim dossier As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "renvanor-tests", "explorer")).FullName
-        Dim ouverts As String = Path.Combine(dossier, "ouverts.txt")
+        ' L'explorer.exe de stubs/ sur le PATH, comme à la commande de démarrage, noté dans un fichier.
+        Dim ouverts As String = Path.Combine(Path.GetTempPath(), "renvanor-tests", "ouverts.txt")
         File.Delete(ouverts)
-        File.WriteAllText(Path.Combine(dossier, "explorer.exe"), "#!/bin/sh" & vbLf & "echo ""$*"" >> """ & ouverts & """" & vbLf)
-        Process.Start("chmod", "+x """ & Path.Combine(dossier, "explorer.exe") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("EXPLORER_LOG", ouverts)
         Dim chemin As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", dossier & Path.PathSeparator & chemin)
+        Environment.SetEnvironmentVariable("PATH", Path.Combine(racine, "stubs", "explorer") & Path.PathSeparator & chemin)
         Try
             Appel(f, "Button14_Click")
             f.Batch_LV.Items(0).Selected = True
@@ -317,8 +332,9 @@ Public Class MkvBatchTests
             Next
         Finally
             Environment.SetEnvironmentVariable("PATH", chemin)
+            Environment.SetEnvironmentVariable("EXPLORER_LOG", Nothing)
         End Try
-        Dim vus() As String = File.ReadAllLines(ouverts).Select(Function(l) l.Replace("\", "/")).ToArray
+        Dim vus() As String = File.ReadAllLines(ouverts).Select(Function(l) l.Replace("explorer: ", "").Replace("\", "/")).ToArray
         Assert.Contains(get_plugin_dir(False).Replace("\", "/"), vus)
         Assert.Contains(Path.GetDirectoryName(DirectCast(f.Batch_LV.Items(0).Tag, routine.fileexport).destination.Replace("\", "/")), vus)
         f.Button12.PerformClick()

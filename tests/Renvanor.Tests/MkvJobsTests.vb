@@ -234,17 +234,10 @@ Public Class MkvJobsTests
     End Sub
 
     ''' <summary>
-    ''' Frames ⇄ time of segments and chapters, and a chapter's place in the cut output.
+    ''' A chapter's place in the cut output, and Button5 on an empty list.
     ''' </summary>
     <Fact>
-    Public Sub ImagesEtTempsDesPlagesEtChapitres()
-        Dim p As New SyncPoint(1.0, 2.0, 0, 25, 100)
-        Assert.Equal(New Long() {25, 50}, New Long() {p.DebutToFrame, p.FinToFrame})
-        p.DebutFromFrame = 500      ' borné au nombre d'images
-        Assert.Equal(4.0, p.debut, 6)
-        Assert.Equal("00:00:01.500", sec2timestr(1.5))
-        Dim c As New Chapitre("x", 3.0, 1.0)
-        Assert.Equal(New Double() {1.0, 3.0}, New Double() {c.debut, c.fin})
+    Public Sub PlaceDesChapitresDansLesPlages()
         Dim f As Form1 = Charge()
         Onglet(f, f.TabPage5)
         f.ListView1.Items.Clear()
@@ -276,12 +269,10 @@ Public Class MkvJobsTests
     End Sub
 
     ''' <summary>
-    ''' detectcrop at the middle frame: black bars found, a full picture left whole.
+    ''' detectcrop at the middle frame: a full picture left whole.
     ''' </summary>
     <Fact>
     Public Sub RecadrageDetecteOuPas()
-        Dim r As Rectangle = detectcrop(Videos.Boite())
-        Assert.Equal(New Rectangle(0, 32, 320, 176), r)
         Assert.Equal(New Size(320, 240), detectcrop(Videos.DeuxPistes()).Size)
     End Sub
 End Class

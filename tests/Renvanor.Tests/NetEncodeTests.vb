@@ -98,11 +98,21 @@ Public Class NetEncodeTests
     End Sub
 
     <Fact>
-    Public Sub N12_ConvertirDirectShowPasseSansErreur()
+    Public Sub N12_ConvertirDirectShowMeneChaqueGrapheAuBout()
         Dim f As Form1 = Fenetre()
         Assert.True(f.DS_Video_Codec.Items.Count > 0)
-        Appel(f, "Button17_Click")
-        Assert.False(File.Exists(f.ListView1.Items(0).SubItems(2).Text))
+        ' Ce que AVS2AVI note à la fin de chaque graphe.
+        Dim journal As New StringWriter
+        Dim ecoute As New TextWriterTraceListener(journal)
+        Trace.Listeners.Add(ecoute)
+        Try
+            Appel(f, "Button17_Click")
+        Finally
+            Trace.Listeners.Remove(ecoute)
+        End Try
+        For Each l As ListViewItem In f.ListView1.Items
+            Assert.Contains(l.SubItems(1).Text & " -> " & l.SubItems(2).Text & " (Complete)", journal.ToString)
+        Next
         Assert.True(f.Enabled)
     End Sub
 

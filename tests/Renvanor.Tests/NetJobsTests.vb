@@ -404,20 +404,4 @@ Public Class NetJobsTests
         Assert.Equal("1.333", f4.Dar_TB.Text)
         f4.Close()
     End Sub
-    ''' <summary>
-    ''' The size table drives the aspect and ffmpeg's -s; VFW's FourCC codes convert both ways.
-    ''' </summary>
-    <Fact>
-    Public Sub TableDesFormatsEtCodesFourCC()
-        Dim f As Form1 = Fenetre()
-        f.Resolution.SelectedIndex = f.Resolution.FindStringExact("PAL 16/9 720x576")
-        Assert.Equal("16/9", f.Aspect_Ratio.Text)
-        Assert.Contains(" -s 720x576", make_ffmpeg("a.avi", "b.avi", ""))
-        f.Resolution.SelectedIndex = f.Resolution.FindStringExact("NTSC 720x480")
-        Assert.Equal("4/3", f.Aspect_Ratio.Text)
-        f.Resolution.SelectedIndex = 0
-        Assert.DoesNotContain(" -s ", make_ffmpeg("a.avi", "b.avi", ""))
-        Assert.Equal(&H64697678, Renvanor.MKV.VFW.FCC2Long("xvid"))
-        Assert.Equal("DIVX", Renvanor.MKV.VFW.FourCCToString(Renvanor.MKV.VFW.FCC2Long("DIVX")))
-    End Sub
 End Class

@@ -12,13 +12,6 @@ Public Module Videos
     End Function
 
     ''' <summary>
-    ''' Video only, no sound.
-    ''' </summary>
-    Public Function SansSon() As String
-        Return fabrique("sansson.mp4", "-f lavfi -i testsrc=size=320x240:rate=25 -t 2 -c:v libx264 -pix_fmt yuv420p")
-    End Function
-
-    ''' <summary>
     ''' 320x180 picture letterboxed to 320x240 (30-pixel black bars), 25 fps, 4 s, one audio track.
     ''' </summary>
     Public Function Boite() As String
