@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Text
-Imports System.Text.RegularExpressions
 Imports System.Globalization
 
 Partial Public Class Form1
@@ -119,10 +117,11 @@ Partial Public Class Form1
 
 #Region "encodage"
     ''' <summary>
-    ''' Conversion "Directe" : un seul passage ffmpeg (plages coupées par trim/atrim puis jointes par
-    ''' concat, recadrage, taille, sous-titres incrustés, x264 et pistes audio) vers un fichier du
-    ''' dossier de travail, puis multiplexage avec chapitres et sous-titres par mkvmerge (MKV) ou
-    ''' MP4Box (MP4). En mode multi le nom porte les modes vidéo et audio. Échap arrête.
+    ''' Conversion "Directe" : deux plages ou plus sont coupées et jointes par routine.concat ; une
+    ''' seule est coupée comme concat coupe une pièce (-ss, -t), son delay décalant l'audio. Un
+    ''' passage ffmpeg (recadrage, taille, sous-titres incrustés, x264 et pistes audio) écrit un
+    ''' fichier du dossier de travail, puis mkvmerge (MKV) ou MP4Box (MP4) y joint chapitres et
+    ''' sous-titres. En mode multi le nom porte les modes vidéo et audio. Échap arrête.
     ''' </summary>
     Public Sub encode(ByVal fe As routine.fileexport, ByVal multi As Boolean)
         Dim travail As String = IIf(fe.pathwork.EndsWith("\"), fe.pathwork, fe.pathwork & "\")
@@ -133,15 +132,23 @@ Partial Public Class Form1
         Dim video As String = travail & "video" & ext
         Dim temp As New List(Of String)({video, travail & "x264-0.log", travail & "x264-0.log.mbtree"})
         Try
-            Dim source As String = fe.muxfile
             Dim img As Double = 1 / Math.Max(Val(CStr(fe.v_FrameRate).Replace(",", ".")), 1)
             Dim plages As New List(Of SyncPoint)
             If fe.resync IsNot Nothing Then plages.AddRange(fe.resync)
             If plages.Count = 0 Then plages.Add(New SyncPoint(0, fe.duration_s, fe.Delay, 1 / img))
-            Dim n As Integer = plages.Count
+            Dim source As String = fe.muxfile
+            Dim coupe As String = ""
+            Dim duree As Double = fe.duration_s
+            If plages.Count > 1 Then
+                source = concat(fe)
+                If source <> fe.muxfile Then temp.Add(source)
+                If keythreadexit Then Exit Sub
+            ElseIf Not fe.isNoCut() Then
+                coupe = String.Format("-ss {0} -t {1} ", sec2timestr(plages(0).debut), sec2timestr(plages(0).fin - plages(0).debut))
+                duree = plages(0).fin - plages(0).debut
+            End If
 
-            ' Sous-titres cochés : incrustés avant la coupe (temps source), sinon recalés sur les
-            ' plages et ajoutés au multiplexage.
+            ' Sous-titres cochés : incrustés au temps source, sinon ajoutés au multiplexage.
             Dim incruste As String = "", soustitres As String = ""
             Dim k As Integer = 0
             For Each s As MediaInfoSubtitleTrack In fe.subtitletrack
@@ -150,74 +157,53 @@ Partial Public Class Form1
                 If s.sourcetype <> MediaInfoSubtitleType.externe Then
                     st = String.Format("{0}st{1}.srt", travail, k)
                     temp.Add(st)
-                    If Not lancer(get_ffmpeg(), String.Format("-y -i {0} -map 0:s:{1} -c:s srt {2}", quote(source), s.stream, quote(st)), ShellCommande.typeofexec.ffmpeg, "Extraction SOUS-TITRE de " & fe.source_base) Then Exit Sub
+                    If Not lancer(get_ffmpeg(), String.Format("-y -i {0} -map 0:s:{1} -c:s srt {2}", quote(fe.muxfile), s.stream, quote(st)), ShellCommande.typeofexec.ffmpeg, "Extraction SOUS-TITRE de " & fe.source_base) Then Exit Sub
                 End If
+                ' La langue de la piste, comme le menu des langues la fait correspondre.
+                Dim lg As Langages = langues.Find(Function(l) l.iso639_1.ToLower = s.LanguageTwoLetter)
+                Dim langue As String = If(lg Is Nothing, s.Language_iso639_3, lg.iso639_3)
                 If s.genlock Then
-                    incruste &= String.Format("subtitles='{0}',", st.Replace("\", "/").Replace(":", "\:"))
+                    incruste &= String.Format("setpts=PTS+{0}/TB,subtitles='{1}',setpts=PTS-STARTPTS,", nb(IIf(coupe = "", 0, plages(0).debut)), st.Replace("\", "/").Replace(":", "\:"))
                 ElseIf File.Exists(st) Then
-                    Dim cale As String = String.Format("{0}st{1}_cale.srt", travail, k)
-                    temp.Add(cale)
-                    srt_cale(plages, img, st, cale)
                     If mp4 Then
-                        soustitres &= " -add " & quote(String.Format("{0}:lang={1}", cale, s.Language_iso639_3))
+                        soustitres &= " -add " & quote(String.Format("{0}:lang={1}", st, langue))
                     Else
-                        soustitres &= String.Format(" --language 0:{0} --default-track 0:{1} --forced-track 0:{2} {3}", s.Language_iso639_3, IIf(s.defaut, "yes", "no"), IIf(s.forcer, "yes", "no"), quote(cale))
+                        soustitres &= String.Format(" --language 0:{0} --default-track 0:{1} --forced-track 0:{2} {3}", langue, IIf(s.defaut, "yes", "no"), IIf(s.forcer, "yes", "no"), quote(st))
                     End If
                 End If
                 k += 1
             Next
 
-            ' Pistes audio : chaque plage est coupée puis décalée de son delay (piste 1) ou de
-            ' Delay2 (piste 2), comme DelayAudio(Trim()) du script Avisynth.
-            Dim graphe_a As String = "", sorties_a As String = "", args_a As String = ""
-            Dim entrees_a(n - 1) As String
-            Dim na As Integer = 0, sa As Integer = 0
+            ' Pistes audio : une plage seule décale la piste 1 de son delay et la piste 2 de Delay2,
+            ' comme DelayAudio(Trim()) du script Avisynth.
+            Dim graphe_a As String = "", args_a As String = ""
+            Dim sa As Integer = 0
             For p As Integer = 1 To 2
                 Dim id As Long = IIf(p = 1, fe.astream, fe.astream2)
                 Dim ai As Integer = fe.audiotrack.FindIndex(Function(t) Val(t.id) = id)
                 If id = -1 Or ai < 0 Then Continue For
                 Dim codec As String = codec_audio(IIf(p = 1, CodecAudio, CodecAudio2), IIf(p = 1, fe.Codec_Audio, fe.Codec_Audio2))
-                If codec = "copy" And fe.isNoCut() Then
-                    args_a &= String.Format(" -map 0:a:{0} -c:a:{1} copy", ai, sa)
+                Dim d As Double = IIf(plages.Count > 1, 0, IIf(p = 1, plages(0).delay, fe.Delay2))
+                Dim decale As String = ""
+                If d > 0 Then decale = String.Format("adelay={0}:all=1,atrim=end={1}", Math.Round(d * 1000), nb(duree))
+                If d < 0 Then decale = String.Format("atrim=start={0},asetpts=PTS-STARTPTS", nb(-d))
+                If decale = "" Then
+                    args_a &= String.Format(" -map 0:a:{0}", ai)
                 Else
-                    ' Une copie ne passe pas les filtres de coupe : la piste est alors réencodée en AAC.
+                    graphe_a &= String.Format(";[0:a:{0}]{1}[a{2}]", ai, decale, p)
+                    args_a &= String.Format(" -map [a{0}]", p)
+                    ' Une copie ne passe pas les filtres : la piste est alors réencodée en AAC.
                     If codec = "copy" Then codec = "aac"
-                    graphe_a &= String.Format("[0:a:{0}]asetpts=PTS-STARTPTS,asplit={1}", ai, n)
-                    For i As Integer = 0 To n - 1
-                        graphe_a &= String.Format("[a{0}_{1}]", p, i)
-                    Next
-                    graphe_a &= ";"
-                    For i As Integer = 0 To n - 1
-                        Dim d As Double = IIf(p = 1, plages(i).delay, fe.Delay2)
-                        Dim decale As String = ""
-                        If d > 0 Then decale = String.Format(",adelay={0}:all=1,atrim=end={1}", Math.Round(d * 1000), nb(plages(i).fin + img - plages(i).debut))
-                        If d < 0 Then decale = String.Format(",atrim=start={0},asetpts=PTS-STARTPTS", nb(-d))
-                        graphe_a &= String.Format("[a{0}_{1}]atrim=start={2}:end={3},asetpts=PTS-STARTPTS{4}[x{0}_{1}];", p, i, nb(plages(i).debut), nb(plages(i).fin + img), decale)
-                        entrees_a(i) &= String.Format("[x{0}_{1}]", p, i)
-                    Next
-                    sorties_a &= String.Format("[c{0}]", p)
-                    na += 1
-                    args_a &= String.Format(" -map [c{0}] -c:a:{1} {2}{3}", p, sa, codec, reglages_audio(fe, p, sa))
                 End If
+                args_a &= String.Format(" -c:a:{0} {1}{2}", sa, codec, If(codec = "copy", "", reglages_audio(fe, p, sa, codec)))
                 Dim lg As Integer = IIf(p = 1, fe.langage_Audio, fe.langage_Audio2)
                 If lg >= 0 AndAlso lg < liste_langues.Length Then args_a &= String.Format(" -metadata:s:a:{0} language={1}", sa, liste_langues(lg).iso639_2.Split("/"c)(0))
                 sa += 1
             Next
 
-            ' Vidéo : plages, jointure, recadrage, taille (pixels carrés) et texte de démonstration.
+            ' Vidéo : recadrage, taille (pixels carrés) et texte de démonstration.
             Dim vi As Integer = Math.Max(0, fe.videotrack.FindIndex(Function(t) Val(t.id) = fe.vstream))
-            Dim graphe_v As String = String.Format("[0:v:{0}]{1}split={2}", vi, incruste, n)
-            Dim concat_v As String = "", concat_av As String = ""
-            For i As Integer = 0 To n - 1
-                graphe_v &= String.Format("[v{0}]", i)
-            Next
-            graphe_v &= ";"
-            For i As Integer = 0 To n - 1
-                graphe_v &= String.Format("[v{0}]trim=start={1}:end={2},setpts=PTS-STARTPTS[w{0}];", i, nb(plages(i).debut), nb(plages(i).fin + img))
-                concat_v &= String.Format("[w{0}]", i)
-                concat_av &= String.Format("[w{0}]{1}", i, entrees_a(i))
-            Next
-            Dim fin_v As String = String.Format(";[v]{0}scale={1}:{2},setsar=1{3}[vf]", IIf(fe.crop, String.Format("crop={0}:{1}:{2}:{3},", fe.croprectangle.Width, fe.croprectangle.Height, fe.croprectangle.X, fe.croprectangle.Y), ""), fe.w_dest, fe.h_dest, insert_demo(fe))
+            Dim graphe_v As String = String.Format("[0:v:{0}]{1}{2}scale={3}:{4},setsar=1{5}[vf]", vi, incruste, IIf(fe.crop, String.Format("crop={0}:{1}:{2}:{3},", fe.croprectangle.Width, fe.croprectangle.Height, fe.croprectangle.X, fe.croprectangle.Y), ""), fe.w_dest, fe.h_dest, insert_demo(fe))
 
             Dim args_v As String = String.Format(" -map [vf] -c:v libx264 -threads {0}", get_processor_thread())
             If fe.preset_video > 0 AndAlso fe.preset_video < preset_table.Length Then args_v &= " -preset " & preset_table(fe.preset_video)
@@ -230,12 +216,12 @@ Partial Public Class Form1
             args_v &= " -pix_fmt " & If(expert AndAlso fe.opts.pix_fmts > 0, t_pix_fmts(fe.opts.pix_fmts), "yuv420p")
             If expert Then args_v &= make_optsx264(fe.opts) & If(fe.opts.fps > 0, " -r " & t_fps(fe.opts.fps), "") & " " & fe.opts.options
 
-            Dim entree As String = "-y -i " & quote(source) & " -filter_complex "
+            Dim entree As String = "-y " & coupe & "-i " & quote(source) & " -filter_complex "
             If fe.debitmode_Video = 1 Then
-                If Not lancer(get_ffmpeg(), entree & quote(graphe_v & concat_v & String.Format("concat=n={0}:v=1:a=0[v]", n) & fin_v) & args_v & " -pass 1 -passlogfile " & quote(travail & "x264") & " -an -f null -", ShellCommande.typeofexec.ffmpeg, "Compression VIDEO (passe 1) de " & fe.source_base) Then Exit Sub
+                If Not lancer(get_ffmpeg(), entree & quote(graphe_v) & args_v & " -pass 1 -passlogfile " & quote(travail & "x264") & " -an -f null -", ShellCommande.typeofexec.ffmpeg, "Compression VIDEO (passe 1) de " & fe.source_base) Then Exit Sub
                 args_v &= " -pass 2 -passlogfile " & quote(travail & "x264")
             End If
-            If Not lancer(get_ffmpeg(), entree & quote(graphe_v & graphe_a & concat_av & String.Format("concat=n={0}:v=1:a={1}[v]{2}", n, na, sorties_a) & fin_v) & args_v & args_a & " -map_chapters -1 " & quote(video), ShellCommande.typeofexec.ffmpeg, "Compression de " & fe.source_base) Then Exit Sub
+            If Not lancer(get_ffmpeg(), entree & quote(graphe_v & graphe_a) & args_v & args_a & " -map_chapters -1 " & quote(video), ShellCommande.typeofexec.ffmpeg, "Compression de " & fe.source_base) Then Exit Sub
             If Not File.Exists(video) Then
                 wtrace(String.Format("Encodage de {0} en échec", fe.source_base))
                 Exit Sub
@@ -308,17 +294,26 @@ Partial Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Débit, fréquence et canaux de la piste p (1 ou 2) pour le flux audio de sortie sa. Une entrée
-    ''' sans nombre (source, auto) ne donne aucune option.
+    ''' Débit (ou qualité), fréquence et canaux de la piste p (1 ou 2), encodée par codec, pour le
+    ''' flux audio de sortie sa. Une entrée sans nombre (source, auto) ne donne aucune option.
     ''' </summary>
-    Private Function reglages_audio(ByVal fe As routine.fileexport, ByVal p As Integer, ByVal sa As Integer) As String
+    Private Function reglages_audio(ByVal fe As routine.fileexport, ByVal p As Integer, ByVal sa As Integer, ByVal codec As String) As String
         Dim cb() As ComboBox = IIf(p = 1, {DebitAudio, Frequence, ChanelAudio}, {DebitAudio2, Frequence2, ChanelAudio2})
         Dim ix() As Integer = IIf(p = 1, {fe.Debit_Audio, fe.Frequence_Audio, fe.Chanel_Audio}, {fe.Debit_Audio2, fe.Frequence_Audio2, fe.Chanel_Audio2})
         Dim txt = Function(c As Integer) If(ix(c) >= 0 AndAlso ix(c) < cb(c).Items.Count, cb(c).Items(ix(c)).ToString.ToLower, "")
         Dim r As String = ""
-        ' Mode 1 : débit du curseur (négatif = auto), sinon celui de la liste.
-        Dim debit As Double = IIf(IIf(p = 1, fe.debitmode_Audio, fe.debitmode_Audio2) = 1, IIf(p = 1, fe.debit_audio_constant, fe.debit_audio_constant2), Val(txt(0)))
-        If debit > 0 Then r &= String.Format(" -b:a:{0} {1}k", sa, debit)
+        ' Mode 1 : qualité du curseur (-1 à 10, négative = auto) dans l'échelle du codec (Vorbis 0 à
+        ' 10, LAME V9 à V0, AAC 0,1 à 2 ; AC3 et FLAC n'en ont pas), sinon débit de la liste.
+        Dim q As Integer = IIf(p = 1, fe.debit_audio_constant, fe.debit_audio_constant2)
+        If IIf(p = 1, fe.debitmode_Audio, fe.debitmode_Audio2) <> 1 Then
+            If Val(txt(0)) > 0 Then r &= String.Format(" -b:a:{0} {1}k", sa, Val(txt(0)))
+        ElseIf q >= 0 Then
+            Select Case codec
+                Case "libvorbis" : r &= String.Format(" -q:a:{0} {1}", sa, q)
+                Case "libmp3lame" : r &= String.Format(" -q:a:{0} {1}", sa, nb((10 - q) * 0.9))
+                Case "aac" : r &= String.Format(" -q:a:{0} {1}", sa, nb(Math.Max(0.1, q / 5)))
+            End Select
+        End If
         Dim hz As Double = Val(txt(1).Replace(",", "."))
         If hz > 0 And hz < 1000 Then hz *= 1000
         If hz > 0 Then r &= String.Format(" -ar:a:{0} {1}", sa, hz)
@@ -327,38 +322,6 @@ Partial Public Class Form1
         If canaux > 0 Then r &= String.Format(" -ac:a:{0} {1}", sa, canaux)
         Return r
     End Function
-
-    ''' <summary>
-    ''' Position d'un instant source dans le fichier coupé, ou -1 hors des plages.
-    ''' </summary>
-    Private Function pos_coupe(ByVal plages As List(Of SyncPoint), ByVal img As Double, ByVal t As Double) As Double
-        Dim cumul As Double = 0
-        For Each s As SyncPoint In plages
-            If t >= s.debut And t < s.fin + img Then Return t - s.debut + cumul
-            cumul += s.fin + img - s.debut
-        Next
-        Return -1
-    End Function
-
-    ''' <summary>
-    ''' Réécrit un SRT sur la durée coupée : les sous-titres qui commencent hors des plages sont
-    ''' retirés, les autres renumérotés.
-    ''' </summary>
-    Private Sub srt_cale(ByVal plages As List(Of SyncPoint), ByVal img As Double, ByVal src As String, ByVal dst As String)
-        Dim r As New Regex("(\d+):(\d+):(\d+)[,.](\d+)\s*-->\s*(\d+):(\d+):(\d+)[,.](\d+)")
-        Dim sortie As New StringBuilder
-        Dim n As Integer = 0
-        For Each bloc As String In Regex.Split(File.ReadAllText(src).Replace(vbCr, ""), "\n\s*\n")
-            Dim m As Match = r.Match(bloc)
-            If Not m.Success Then Continue For
-            Dim sec = Function(g As Integer) Val(m.Groups(g).Value) * 3600 + Val(m.Groups(g + 1).Value) * 60 + Val(m.Groups(g + 2).Value) + Val("0." & m.Groups(g + 3).Value)
-            Dim d As Double = pos_coupe(plages, img, sec(1))
-            If d < 0 Then Continue For
-            n += 1
-            sortie.AppendFormat("{0}{1}{2} --> {3}{1}{4}{1}{1}", n, vbCrLf, sec2timestr(d).Replace(".", ","), sec2timestr(d + sec(5) - sec(1)).Replace(".", ","), bloc.Substring(m.Index + m.Length).Trim(vbLf).Replace(vbLf, vbCrLf))
-        Next
-        File.WriteAllText(dst, sortie.ToString, New UTF8Encoding(False))
-    End Sub
 
     ''' <summary>
     ''' Nombre avec un point décimal pour les filtres ffmpeg.

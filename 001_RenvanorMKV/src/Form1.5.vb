@@ -257,10 +257,8 @@ Partial Public Class Form1
 
                 Else
 
-                    ' Division binds before subtraction, so this is the current position less one
-                    ' frame's duration, 0.04 at 25 fps. The VFW branch stores AVIview.Position
-                    ' unchanged.
-                    FrameIn.Text = get_currentpos() - 1 / export.v_FrameRate
+                    ' The current frame, as MarkIn takes it.
+                    FrameIn.Text = get_framepos()
 
                 End If
 
@@ -283,7 +281,7 @@ Partial Public Class Form1
 
                 Else
 
-                    FrameOut.Text = get_currentpos() - 1 / export.v_FrameRate
+                    FrameOut.Text = get_framepos()
 
                 End If
 
@@ -397,16 +395,16 @@ Partial Public Class Form1
                     If Control.ModifierKeys = Keys.Shift Then
 
                         ' Shift plays the generated AviSynth script with last argument 0, and Ctrl
-                        ' with 1. A nonzero TrackBar1 value becomes an -ss start offset.
-                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(TrackBar1.Value), "") & String.Format(" {0}", quote(make_avs(export, export.w_dest, export.h_dest, avs_createmode.avs_video_audio, "audio", 0))), AppWinStyle.Hide)
+                        ' with 1. A nonzero position becomes an -ss start offset.
+                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(get_currentpos()), "") & String.Format(" {0}", quote(make_avs(export, export.w_dest, export.h_dest, avs_createmode.avs_video_audio, "audio", 0))), AppWinStyle.Hide)
 
                     ElseIf Control.ModifierKeys = Keys.Control Then
 
-                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(TrackBar1.Value), "") & String.Format(" {0}", quote(make_avs(export, export.w_dest, export.h_dest, avs_createmode.avs_video_audio, "audio", 1))), AppWinStyle.Hide)
+                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(get_currentpos()), "") & String.Format(" {0}", quote(make_avs(export, export.w_dest, export.h_dest, avs_createmode.avs_video_audio, "audio", 1))), AppWinStyle.Hide)
 
                     Else
 
-                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(TrackBar1.Value), "") & String.Format(" {0}", quote(export.muxfile)), AppWinStyle.Hide)
+                        Shell(get_ffplay() & IIf(TrackBar1.Value <> 0, " -ss " & sec2timestr(get_currentpos()), "") & String.Format(" {0}", quote(export.muxfile)), AppWinStyle.Hide)
 
                     End If
 

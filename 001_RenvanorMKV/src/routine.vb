@@ -476,11 +476,11 @@ Public Module routine
             concatlist = concatlist.Substring(0, concatlist.Length - 1)
         End If
         codec = ""
-        ' Only AAC audio adds options to the final join. Every other format is joined with a plain
-        ' stream copy.
+        ' Only AAC audio adds options to the final join: its ADTS frames from the pieces become the
+        ' final container's AAC. Every other format is joined with a plain stream copy.
         Select Case fe.a_Format.ToUpper.Trim
             Case "AAC"
-                codec += " -bsf:a aac_adtstoasc -f mpegts"
+                codec += " -bsf:a aac_adtstoasc"
         End Select
         ' The joined file is "temp" plus the final extension in the work folder, for example
         ' "temp.mp4".

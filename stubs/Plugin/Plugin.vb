@@ -48,8 +48,10 @@ Module Plugin
 
 #Region "Outils"
     ' Un argument avec "\" qui désigne un fichier ou un dossier existant (ou dans un dossier existant)
-    ' passe en "/" ; les chaînes de filtres et les chemins à lettre de lecteur restent tels quels.
+    ' passe en "/" (chacun des fichiers d'une entrée "concat:a|b") ; les chaînes de filtres et les
+    ' chemins à lettre de lecteur restent tels quels.
     Function Chemin(ByVal s As String) As String
+        If s.StartsWith("concat:") Then Return "concat:" & String.Join("|", s.Substring(7).Split("|"c).Select(AddressOf Chemin))
         If Not s.Contains("\") OrElse (s.Length > 1 AndAlso s(1) = ":"c) Then Return s
         Dim b As String = s.Replace("\", "/")
         Try

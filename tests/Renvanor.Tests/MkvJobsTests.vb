@@ -48,16 +48,22 @@ Public Class MkvJobsTests
         Assert.True(f.Batch_LV.LargeImageList.Images.ContainsKey(l.ImageKey))
     End Sub
 
-    <Fact>
-    Public Sub M3_LeCurseurDeplaceLaPositionEtStopRevientAuDebut()
-        Dim f As Form1 = Charge()
+    ''' <summary>
+    ''' Drags the preview slider to the middle: MouseDown, values, then MouseUp, which seeks.
+    ''' </summary>
+    Private Shared Sub AuMilieu(ByVal f As Form1)
         Appel(f, "PauseBtn_Click")
-        ' Glisser le curseur : MouseDown, valeurs, puis MouseUp qui fait la recherche.
         Dim souris As New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)
         Appel(f, "TrackBar1_MouseDown", f.TrackBar1, souris)
         f.TrackBar1.Value = f.TrackBar1.Maximum \ 2
         Appel(f, "TrackBar1_Scroll1", f.TrackBar1)
         Appel(f, "TrackBar1_MouseUp", f.TrackBar1, souris)
+    End Sub
+
+    <Fact>
+    Public Sub M3_LeCurseurDeplaceLaPositionEtStopRevientAuDebut()
+        Dim f As Form1 = Charge()
+        AuMilieu(f)
         Assert.Equal(export.duration_s / 2, f.get_currentpos(), 1)
         Assert.Equal(Math.Floor(f.get_currentpos() * export.v_FrameRate), f.get_framepos())
         Appel(f, "StopBtn_Click")
@@ -65,8 +71,9 @@ Public Class MkvJobsTests
     End Sub
 
     <Fact>
-    Public Sub M4_F12LanceFfplaySurLaSource()
+    Public Sub M4_F12LanceFfplaySurLaSourceALaPositionVue()
         Dim f As Form1 = Charge()
+        AuMilieu(f)
         Dim avant As New HashSet(Of Integer)(Process.GetProcesses().Select(Function(p) p.Id))
         Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.F12))
         Dim lance As Process = Nothing
@@ -78,7 +85,7 @@ Public Class MkvJobsTests
                     ligne = File.ReadAllText("/proc/" & p.Id & "/cmdline").Replace(ChrW(0), " ")
                 Catch
                 End Try
-                If ligne.Contains("ffplay") AndAlso ligne.Contains(Path.GetFileName(export.muxfile)) Then lance = p
+                If ligne.Contains("ffplay") AndAlso ligne.Contains("-ss " & sec2timestr(f.get_currentpos()) & " ") AndAlso ligne.Contains(Path.GetFileName(export.muxfile)) Then lance = p
             Next
             If lance IsNot Nothing Then Exit For
             Threading.Thread.Sleep(100)
@@ -136,6 +143,13 @@ Public Class MkvJobsTests
         Assert.Equal(n + 1, f.ListView1.Items.Count)
         Appel(f, "Button5_Click")
         Assert.Equal(n, f.ListView1.Items.Count)
+        ' I et O marquent l'image vue, comme MarkIn et MarkOut.
+        AuMilieu(f)
+        f.ActiveControl = f.ListView1
+        Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.I))
+        Assert.Equal(f.get_framepos().ToString, f.FrameIn.Text)
+        Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.O))
+        Assert.Equal(f.get_framepos().ToString, f.FrameOut.Text)
     End Sub
 
     <Fact>
@@ -180,6 +194,12 @@ Public Class MkvJobsTests
         Dim a As String = Convertit(f, "codec_name,sample_rate,channels,bit_rate")
         f.CodecAudio.SelectedIndex = 0 : f.Frequence.SelectedIndex = 0 : f.ChanelAudio.SelectedIndex = 0 : f.DebitAudio.SelectedIndex = 0
         Assert.Contains("ac3,32000,1,96000", a)
+        ' Qualité (curseur 5 sur 10) : l'échelle d'AAC, pas 5 kbit/s.
+        f.Label6.Tag = 1
+        f.Taux_Bitrate_Audio.Value = 5
+        Dim q As String = Convertit(f, "codec_name:stream_tags=BPS")
+        f.Label6.Tag = 0
+        Assert.InRange(Val(q.Substring(q.IndexOf("aac,") + 4)), 24000, 200000)
     End Sub
 
     <Fact>
@@ -200,7 +220,7 @@ Public Class MkvJobsTests
     Public Sub M11_SousTitresCochesMarquesEtExtraits()
         Dim srt As String = Path.Combine(Path.GetTempPath(), "renvanor-tests", "st.srt")
         File.WriteAllText(srt, "1" & vbCrLf & "00:00:01,000 --> 00:00:02,000" & vbCrLf & "Bonjour" & vbCrLf & vbCrLf)
-        Dim mkv As String = Videos.fabrique("soustitres.mkv", "-i """ & Videos.Boite() & """ -i """ & srt & """ -map 0 -map 1 -c copy -c:s srt")
+        Dim mkv As String = Videos.fabrique("soustitres-fr.mkv", "-i """ & Videos.Boite() & """ -i """ & srt & """ -map 0 -map 1 -c copy -c:s srt -metadata:s:s:0 language=fre")
         Dim f As Form1 = MkvTests.Principal()
         Deposer(f, mkv)
         Onglet(f, f.TabPage9)
@@ -215,10 +235,11 @@ Public Class MkvJobsTests
         ' La piste cochée passe dans le MKV converti (à côté de la source) avec ses marques.
         f.ComboBox2.SelectedIndex = 0
         f.Destination_TB.Text = Path.Combine(Path.GetDirectoryName(mkv), "soustitres-sortie.mkv")
-        Dim st As String = Convertit(f, "codec_type:stream_disposition=default,forced")
+        Dim st As String = Convertit(f, "codec_type:stream_disposition=default,forced:stream_tags=language")
         f.DéfautToolStripMenuItem.PerformClick()
         f.ForcéToolStripMenuItem.PerformClick()
-        Assert.Contains("subtitle,1,1", st)
+        ' Avec sa langue, « (fr) » dans la liste.
+        Assert.Contains("subtitle,1,1,fre", st)
     End Sub
 
     <Fact>

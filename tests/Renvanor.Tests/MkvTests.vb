@@ -48,6 +48,30 @@ Public Class MkvTests
     End Sub
 
     <Fact>
+    Public Sub M13_DeuxPlagesJointesParConcatEtUnePlageDecaleeDeSonDelay()
+        Dim f As Form1 = Principal()
+        Deposer(f, fabrique("plages.mp4", "-f lavfi -i testsrc=size=320x240:rate=25 -f lavfi -i sine=f=440 -t 6 -g 25 -c:v libx264 -pix_fmt yuv420p -c:a aac"))
+        f.RadioButton1.Checked = True
+        f.ListView1.Items.Clear()
+        f.ListView1.Items.Add("a").Tag = New SyncPoint(1, 3, 0)
+        f.ListView1.Items.Add("b").Tag = New SyncPoint(4, 6, 0)
+        Dim c As New Chapitre("c", 4.5, 4.5)
+        f.ListView2.Items.Clear()
+        f.ListView2.Items.Add("c").Tag = c
+        Convertir(f)
+        Dim sortie As String = """" & export.destination & """"
+        Assert.InRange(Val(Outil("ffprobe", "-v error -show_entries format=duration -of csv=p=0 " & sortie)), 3.5, 4.6)
+        Assert.Equal(f.get_chapter_pos(c), Val(Outil("ffprobe", "-v error -show_entries chapter=start_time -of csv=p=0 " & sortie)), 1)
+        ' Une plage seule : coupée à 2 s, le son décalé de son delay (0,5 s de silence au début).
+        f.ListView2.Items.Clear()
+        f.ListView1.Items.Clear()
+        f.ListView1.Items.Add("a").Tag = New SyncPoint(1, 3, 0.5)
+        Convertir(f)
+        Assert.InRange(Val(Outil("ffprobe", "-v error -show_entries format=duration -of csv=p=0 " & sortie)), 1.9, 2.2)
+        Assert.True(Outil("ffmpeg", "-v error -i " & sortie & " -map 0:a:0 -t 0.4 -ac 1 -f s16le -").All(Function(o) o = ChrW(0)))
+    End Sub
+
+    <Fact>
     Public Sub M13_EchapInterromptLaConversion()
         Dim f As Form1 = Principal()
         Deposer(f, fabrique("longue.mov", "-f lavfi -i testsrc=size=640x360:rate=25 -f lavfi -i sine -t 60 -c:v libx264 -preset ultrafast -pix_fmt yuv420p -c:a aac"))
