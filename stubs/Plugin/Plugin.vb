@@ -430,6 +430,9 @@ Module Plugin
         Dim c As Clip = TryCast(If(fini, retour, Var("last")), Clip)
         If c Is Nothing Then Throw New Exception(f & " : le script ne rend pas de clip")
         d = If(c.Fps > 0, c.Frames / c.Fps, 0)
+        ' Un -ss au-delà de la fin du script (position dans la source, script coupé) : la recherche
+        ' échoue et la lecture part du début, comme l'entrée AviSynth de ffmpeg/ffplay (« could not seek »).
+        If ss IsNot Nothing AndAlso d > 0 AndAlso ss.Split(":"c).Aggregate(0.0, Function(a, x) a * 60 + Val(x)) >= d Then ss = Nothing
         Dim vo As String = Nothing, ao As String = Nothing
         For passe = 1 To 2
             graphe.Clear() : memo.Clear() : pris.Clear() : nf = 0
