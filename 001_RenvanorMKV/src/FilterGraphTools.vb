@@ -36,13 +36,18 @@ Public Module FilterGraphTools
     ''' en a pas.
     ''' </summary>
     Public Function AddFilterByName(ByVal graph As IFilterGraph, ByVal deviceCat As Guid, ByVal friendlyName As String) As IBaseFilter
-        For Each d As DsDevice In DsDevice.GetDevicesOfCat(deviceCat)
-            If d.Name = friendlyName Then
+        Dim filter As IBaseFilter = filtre(deviceCat, friendlyName)
+        If filter IsNot Nothing Then DsError.ThrowExceptionForHR(graph.AddFilter(filter, friendlyName))
+        Return filter
+    End Function
+
+    ''' <summary>Filtre DirectShow de la catégorie portant ce nom, Nothing s'il n'y est pas.</summary>
+    Public Function filtre(ByVal categorie As Guid, ByVal nom As String) As IBaseFilter
+        For Each d As DsDevice In DsDevice.GetDevicesOfCat(categorie)
+            If d.Name = nom Then
                 Dim o As Object = Nothing
                 d.Mon.BindToObject(Nothing, Nothing, GetType(IBaseFilter).GUID, o)
-                Dim filter As IBaseFilter = CType(o, IBaseFilter)
-                DsError.ThrowExceptionForHR(graph.AddFilter(filter, friendlyName))
-                Return filter
+                Return CType(o, IBaseFilter)
             End If
         Next
         Return Nothing

@@ -445,18 +445,6 @@ Public Module Module1
         End If
     End Sub
 
-    ''' <summary>Filtre DirectShow de la catégorie portant ce nom, Nothing s'il n'y est pas.</summary>
-    Private Function filtre(ByVal categorie As Guid, ByVal nom As String) As IBaseFilter
-        For Each d As DsDevice In DsDevice.GetDevicesOfCat(categorie)
-            If d.Name = nom Then
-                Dim o As Object = Nothing
-                d.Mon.BindToObject(Nothing, Nothing, GetType(IBaseFilter).GUID, o)
-                Return CType(o, IBaseFilter)
-            End If
-        Next
-        Return Nothing
-    End Function
-
     ''' <summary>
     ''' Encode le script en AVI par un graphe DirectShow : source, compresseurs vidéo et audio de
     ''' l'onglet DirectShow, multiplexeur AVI écrivant destination ; attend la fin du graphe.
@@ -468,8 +456,8 @@ Public Module Module1
         DsError.ThrowExceptionForHR(cg.SetFiltergraph(fg))
         DsError.ThrowExceptionForHR(cg.SetOutputFileName(MediaSubType.Avi, destination, mux, sink))
         DsError.ThrowExceptionForHR(fg.AddSourceFilter(avs, "Source", src))
-        Dim vc As IBaseFilter = filtre(FilterCategory.VideoCompressorCategory, Form1.DS_Video_Codec.Text)
-        Dim ac As IBaseFilter = filtre(FilterCategory.AudioCompressorCategory, Form1.DS_Audio_Codec.Text)
+        Dim vc As IBaseFilter = FilterGraphTools.filtre(FilterCategory.VideoCompressorCategory, Form1.DS_Video_Codec.Text)
+        Dim ac As IBaseFilter = FilterGraphTools.filtre(FilterCategory.AudioCompressorCategory, Form1.DS_Audio_Codec.Text)
         If vc IsNot Nothing Then fg.AddFilter(vc, Form1.DS_Video_Codec.Text)
         If ac IsNot Nothing Then fg.AddFilter(ac, Form1.DS_Audio_Codec.Text)
         DsError.ThrowExceptionForHR(cg.RenderStream(Nothing, MediaType.Video, src, vc, mux))
@@ -490,7 +478,7 @@ Public Module Module1
     ''' <summary>Ouvre les pages de propriétés du filtre nommé de la catégorie, ou dit qu'il n'en a pas.</summary>
     Public Sub config_filter_guid(ByVal nom As String, ByVal hwnd As IntPtr, ByVal categorie As Guid)
         Try
-            Dim pp As ISpecifyPropertyPages = TryCast(filtre(categorie, nom), ISpecifyPropertyPages)
+            Dim pp As ISpecifyPropertyPages = TryCast(FilterGraphTools.filtre(categorie, nom), ISpecifyPropertyPages)
             If pp Is Nothing Then
                 MsgBox("Le filtre " & nom & " n'a pas de page de configuration.", MsgBoxStyle.Information)
                 Exit Sub
