@@ -432,9 +432,9 @@ Public Module routine
         Select Case fe.v_Format.ToUpper.Trim
             Case "AVC"
                 Select Case fe.p_Format
-                    Case "MPEG-4"
+                    Case "MPEG-4", "Matroska"
                         ' The concat protocol joins the pieces byte after byte, so AVC from an
-                        ' MPEG-4 container is rewritten as Annex B in MPEG-TS pieces.
+                        ' MPEG-4 or Matroska container is rewritten as Annex B in MPEG-TS pieces.
                         codec += "-c copy -bsf:v h264_mp4toannexb -f mpegts"
                         ext = ".ts"
                     Case Else
@@ -477,10 +477,11 @@ Public Module routine
         End If
         codec = ""
         ' Only AAC audio adds options to the final join: its ADTS frames from the pieces become the
-        ' final container's AAC. Every other format is joined with a plain stream copy.
+        ' final container's AAC, unless that container is MPEG-TS, which keeps them. Every other
+        ' format is joined with a plain stream copy.
         Select Case fe.a_Format.ToUpper.Trim
             Case "AAC"
-                codec += " -bsf:a aac_adtstoasc"
+                If fe.p_Format <> "MPEG-TS" Then codec += " -bsf:a aac_adtstoasc"
         End Select
         ' The joined file is "temp" plus the final extension in the work folder, for example
         ' "temp.mp4".

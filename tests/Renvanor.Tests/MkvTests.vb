@@ -71,6 +71,25 @@ Public Class MkvTests
         Assert.True(Outil("ffmpeg", "-v error -i " & sortie & " -map 0:a:0 -t 0.4 -ac 1 -f s16le -").All(Function(o) o = ChrW(0)))
     End Sub
 
+    <Theory>
+    <InlineData("jointes.mkv")>
+    <InlineData("jointes.ts")>
+    Public Sub M13_DeuxPlagesDUnMkvOuDUnTsSontJointes(ByVal nom As String)
+        Dim f As Form1 = Principal()
+        ' force-cfr : MediaInfo ne lit la cadence d'un TS que dans le flux H.264.
+        Dim source As String = fabrique(nom, "-f lavfi -i testsrc=size=320x240:rate=25 -f lavfi -i sine=f=440 -t 10 -g 25 -c:v libx264 -x264-params force-cfr=1 -pix_fmt yuv420p -c:a aac")
+        File.Delete(Path.ChangeExtension(source, ".mp4"))
+        Deposer(f, source)
+        f.RadioButton2.Checked = True
+        f.ListView2.Items.Clear()
+        f.ListView1.Items.Clear()
+        f.ListView1.Items.Add("a").Tag = New SyncPoint(1, 3, 0)
+        f.ListView1.Items.Add("b").Tag = New SyncPoint(6, 8, 0)
+        Convertir(f)
+        ' 2 × 50 images, plus la seconde avant chaque plage qu'une coupe d'un MKV sans réencodage garde.
+        Assert.InRange(Val(Outil("ffprobe", "-v error -select_streams v:0 -count_packets -show_entries stream=nb_read_packets -of csv=p=0 """ & export.destination & """")), 95, 160)
+    End Sub
+
     <Fact>
     Public Sub M13_EchapInterromptLaConversion()
         Dim f As Form1 = Principal()
