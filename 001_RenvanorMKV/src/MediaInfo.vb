@@ -108,6 +108,7 @@ Public Class MediaInfo
         Handle = MediaInfoA_New()
         MediaInfoA_Option(Handle, U8("CharSet"), U8("UTF-8"))
         MediaInfoA_Option(Handle, U8("Legacy"), U8("1")) ' rend les anciens champs (« Codec ») que lit le code
+        MediaInfoA_Option(Handle, U8("LineSeparator"), U8(vbCrLf)) ' fins de ligne CR LF, comme sous Windows, que découpe GetTextTracks
     End Sub
 
     Protected Overrides Sub Finalize()

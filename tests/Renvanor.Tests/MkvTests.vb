@@ -91,6 +91,24 @@ Public Class MkvTests
     End Sub
 
     <Fact>
+    Public Sub M8_UnTsSansChapitreDevientUnMkvDontLesChapitresSontLus()
+        Dim f As Form1 = Principal()
+        Dim source As String = fabrique("chapitres.ts", "-f lavfi -i testsrc=size=320x240:rate=25 -f lavfi -i sine=f=440 -t 4 -c:v libx264 -x264-params force-cfr=1 -pix_fmt yuv420p -c:a aac")
+        File.Delete(Path.ChangeExtension(source, ".mkv"))
+        export = f.import_file(source)
+        Assert.Equal(0, f.ListView2.Items.Count)
+        f.RadioButton1.Checked = True
+        Convertir(f)
+        Assert.True(File.Exists(export.destination), export.destination)
+        Dim txt As String = Path.ChangeExtension(source, ".txt")
+        File.WriteAllText(txt, "CHAPTER01=00:00:01.000" & vbLf & "CHAPTER01NAME=Intro" & vbLf & "CHAPTER02=00:00:03.000" & vbLf & "CHAPTER02NAME=Fin" & vbLf)
+        Dim mkv As String = source & ".mkv"
+        Outil("mkvmerge", "-q -o """ & mkv & """ --chapter-language eng --chapters """ & txt & """ """ & export.destination & """")
+        export = f.import_file(mkv)
+        Assert.Equal({"Intro 1", "Fin 3"}, f.ListView2.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & " " & DirectCast(i.Tag, Chapitre).debut))
+    End Sub
+
+    <Fact>
     Public Sub M13_EchapInterromptLaConversion()
         Dim f As Form1 = Principal()
         Deposer(f, fabrique("longue.mov", "-f lavfi -i testsrc=size=640x360:rate=25 -f lavfi -i sine -t 60 -c:v libx264 -preset ultrafast -pix_fmt yuv420p -c:a aac"))
