@@ -280,8 +280,11 @@ Public Class AVIFile
     Public Sub Draw()
         If Not Control Is Nothing AndAlso Control.Visible Then
             Dim g As Graphics = Control.CreateGraphics
-            Draw(g)
-            g.Dispose()
+            Try
+                Draw(g)
+            Finally
+                g.Dispose()
+            End Try
         End If
     End Sub
 
@@ -349,6 +352,7 @@ Public Class AVIFile
                         g.FillRectangle(b, 0, Control.Height - cropy2, Control.Width, cropy2)
                         b.Dispose()
                     End If
+                    img.Dispose()
                 End If
             End If
         Catch ex As Exception
@@ -369,6 +373,9 @@ Public Class AVIFile
         Dim method As MethodInfo = GetType(Bitmap).GetMethod("FromGDIplus", BindingFlags.NonPublic Or BindingFlags.Static)
         Dim pImage As IntPtr = IntPtr.Zero
         Dim status As Integer = GdipCreateBitmapFromGdiDib(pDIB, pPixels, pImage)
+        If status <> 0 OrElse pImage = IntPtr.Zero Then
+            Throw New Exception("GdipCreateBitmapFromGdiDib failed")
+        End If
         Return CType(method.Invoke(Nothing, New Object() {pImage}), Bitmap)
     End Function
 
