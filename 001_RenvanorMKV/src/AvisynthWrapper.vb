@@ -222,8 +222,8 @@ Partial Module AvisynthWrapper
             Return Me._vi.audio_samples_per_second
         End Function
 
-        Public Function SamplesCount() As Integer
-            Return Me._vi.num_audio_frames
+        Public Function SamplesCount() As Long
+            Return Me._vi.num_audio_samples
         End Function
 
         Public Function SampleType() As AudioSampleType
@@ -272,8 +272,6 @@ Partial Module AvisynthWrapper
             Dim gc As Runtime.InteropServices.GCHandle = Runtime.InteropServices.GCHandle.Alloc(buffer, Runtime.InteropServices.GCHandleType.Pinned)
             Try
                 Me.ReadAudio(gc.AddrOfPinnedObject, offset, count)
-            Catch ex As Exception
-
             Finally
                 gc.Free()
             End Try
@@ -339,8 +337,7 @@ Partial Module AvisynthWrapper
         End Function
 
         Public Function AudioSizeBytes() As Long
-            ' The product is computed as Integer and only then widened to Long, so a size
-            ' above 2,147,483,647 throws OverflowException instead of fitting the Long.
+            ' The product is computed as Long, so a size above 2,147,483,647 fits the Long.
             Return SamplesCount() * ChannelsCount() * BytesPerSample()
         End Function
     End Class
@@ -433,7 +430,7 @@ Partial Module AvisynthWrapper
     ''' </summary>
     Public Function GetFPSFromAVSFile(ByVal strAVSScript As String) As Double
         Using env As New AvisynthWrapper.AviSynthScriptEnvironment()
-            Using clip As AvisynthWrapper.AviSynthClip = env.OpenScriptFile(routine.export.avs_preview, AviSynthColorSpace.YV12)
+            Using clip As AvisynthWrapper.AviSynthClip = env.OpenScriptFile(strAVSScript, AviSynthColorSpace.YV12)
                 If clip.hasVideo Then
                     Return clip.Raten / clip.Rated
                 End If
@@ -450,7 +447,7 @@ Partial Module AvisynthWrapper
         Try
             'open the script file in AVISYNTH
             Using env As New AvisynthWrapper.AviSynthScriptEnvironment()
-                Using clip As AvisynthWrapper.AviSynthClip = env.OpenScriptFile(routine.export.avs_preview, AviSynthColorSpace.YV12)
+                Using clip As AvisynthWrapper.AviSynthClip = env.OpenScriptFile(avsFile, AviSynthColorSpace.YV12)
                     ' IYUV has the same enum value as I420, so it is accepted too.
                     If Not clip.originalColorSpace = AviSynthColorSpace.YV12 And Not clip.originalColorSpace = AviSynthColorSpace.I420 Then
                         Return String.Format("Le clip AVISYNTH est au format {0}. Espace Colorimétrique a modifier en YV12", clip.originalColorSpace.ToString())
@@ -506,6 +503,7 @@ Partial Module AvisynthWrapper
     End Class
 
     Public NotInheritable Class AvsFile
+        Implements IDisposable
         Private _clip As AviSynthClip = Nothing
         Private enviroment As AviSynthScriptEnvironment = Nothing
         Private videoReader As AvsVideoReader
@@ -549,8 +547,11 @@ Partial Module AvisynthWrapper
                 ' Drawing through CreateGraphics does not persist: the next repaint of the
                 ' control erases it.
                 Dim gfx As Graphics = _Control.CreateGraphics()
-                Draw(gfx)
-                gfx.Dispose()
+                Try
+                    Draw(gfx)
+                Finally
+                    gfx.Dispose()
+                End Try
             End If
         End Sub
 
@@ -605,6 +606,7 @@ Partial Module AvisynthWrapper
                         g.FillRectangle(brush, 0.0F, control().Height - cropB, CSng(control().Width), cropB)
                         brush.Dispose()
                     End If
+                    frame.Dispose()
                 End If
             Catch ex As Exception
                 HandleException(ex)
@@ -634,7 +636,9 @@ Partial Module AvisynthWrapper
                     dest.Y = (control().Height - dest.Height) / 2.0F
                     dest.X = (control().Width - dest.Width) / 2.0F
                     gfx.DrawImage(frame, dest)
+                    frame.Dispose()
                 End If
+                gfx.Dispose()
                 Return result
             Catch ex As Exception
                 HandleException(ex)
@@ -729,6 +733,10 @@ Partial Module AvisynthWrapper
                 enviroment = Nothing
             End If
             GC.SuppressFinalize(Me)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            cleanup()
         End Sub
 
         ''' <summary>

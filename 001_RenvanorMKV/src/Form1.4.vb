@@ -355,6 +355,8 @@ Partial Public Class Form1
                 Try
                     If TypeOf AVIview Is AVIFile Then
                         TryCast(AVIview, AVIFile).Close()
+                    ElseIf TypeOf AVIview Is AvisynthWrapper.AvsFile Then
+                        TryCast(AVIview, AvisynthWrapper.AvsFile).Dispose()
                     End If
 
                 Catch ex As Exception
