@@ -2,11 +2,14 @@ Public Class Dialog2
    Dim Client As New System.Net.WebClient
    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
       Try
-         AddHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
-         AddHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadCompleted
          ProgressBar1.Visible = True
          Me.Cursor = Cursors.WaitCursor
          Client.DownloadFileAsync(New Uri(Web_update.Downuri), My.Computer.FileSystem.SpecialDirectories.Temp.ToString() + "\renvanor.MKV.exe")
+         RemoveHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
+         RemoveHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadCompleted
+         RemoveHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadNoExecCompleted
+         AddHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
+         AddHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadCompleted
       Catch ex As Exception
          wtrace(ex)
          MessageBox.Show("Téléchargement impossible", "Erreur", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -57,11 +60,14 @@ Public Class Dialog2
       Dim test As DialogResult = FolderBrowserDialog1.ShowDialog
       If test = Windows.Forms.DialogResult.OK Then
          Try
-            AddHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
-            AddHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadNoExecCompleted
             ProgressBar1.Visible = True
             Me.Cursor = Cursors.WaitCursor
             Client.DownloadFileAsync(New Uri(Web_update.Downuri), FolderBrowserDialog1.SelectedPath.ToString() + "\Renvanor.MKV_(" + DateTime.Today.ToShortDateString().ToString().Replace("/", ".") + ").exe")
+            RemoveHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
+            RemoveHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadCompleted
+            RemoveHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadNoExecCompleted
+            AddHandler Client.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
+            AddHandler Client.DownloadFileCompleted, AddressOf OnFileDownloadNoExecCompleted
          Catch ex As Exception
             wtrace(ex)
             MessageBox.Show("Téléchargement impossible", "Erreur", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
