@@ -67,18 +67,18 @@ Partial Public Class Form1
             sender.text = export.croprectangle.Top
         End If
         ' CInt normalises the text, rounding any decimal to an integer.
-        sender.text = CInt(sender.text)
+        If IsNumeric(sender.text) Then sender.text = CInt(sender.text)
     End Sub
 
     Private Sub CropMenu_Top_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CropMenu_Top.TextChanged
-        If IsNumeric(sender.text) Then
+        If IsNumeric(sender.text) AndAlso export IsNot Nothing Then
             export.croprectangle.Y = CInt(sender.text)
             Me.viewcrop(export.croprectangle, PictureBox1, True, True)
         End If
     End Sub
 
     Private Sub PictureBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
-        Me.viewcrop(export.croprectangle, PictureBox1, True, True)
+        If export IsNot Nothing Then Me.viewcrop(export.croprectangle, PictureBox1, True, True)
     End Sub
 
     Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

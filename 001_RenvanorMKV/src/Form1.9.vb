@@ -139,11 +139,11 @@ Partial Public Class Form1
         ' Non-numeric text is restored from the current crop value. CInt then normalises the text,
         ' so "12.6" becomes "13".
         If IsNumeric(sender.text) = False Then If Not export Is Nothing Then sender.text = export.croprectangle.Width
-        sender.text = CInt(sender.text)
+        If IsNumeric(sender.text) Then sender.text = CInt(sender.text)
     End Sub
 
     Private Sub CropMenu_Width_TextChanged(sender As System.Object, e As System.EventArgs) Handles CropMenu_Width.TextChanged
-        If IsNumeric(sender.text) Then
+        If IsNumeric(sender.text) AndAlso export IsNot Nothing Then
             ' Decimal text passes IsNumeric and is rounded when stored as an integer.
             export.croprectangle.Width = sender.text
             viewcrop(export.croprectangle, PictureBox1, True, True)
@@ -152,11 +152,11 @@ Partial Public Class Form1
 
     Private Sub CropMenu_Height_LostFocus(sender As System.Object, e As System.EventArgs) Handles CropMenu_Height.LostFocus
         If IsNumeric(sender.text) = False Then If Not export Is Nothing Then sender.text = export.croprectangle.Height
-        sender.text = CInt(sender.text)
+        If IsNumeric(sender.text) Then sender.text = CInt(sender.text)
     End Sub
 
     Private Sub CropMenu_Height_TextChanged(sender As System.Object, e As System.EventArgs) Handles CropMenu_Height.TextChanged
-        If IsNumeric(sender.text) Then
+        If IsNumeric(sender.text) AndAlso export IsNot Nothing Then
             export.croprectangle.Height = sender.text
             viewcrop(export.croprectangle, PictureBox1, True, True)
         End If
@@ -212,11 +212,11 @@ Partial Public Class Form1
 
     Private Sub CropMenu_Left_LostFocus(sender As System.Object, e As System.EventArgs) Handles CropMenu_Left.LostFocus
         If IsNumeric(sender.text) = False Then If Not export Is Nothing Then sender.text = export.croprectangle.Left
-        sender.text = CInt(sender.text)
+        If IsNumeric(sender.text) Then sender.text = CInt(sender.text)
     End Sub
 
     Private Sub CropMenu_Left_TextChanged(sender As System.Object, e As System.EventArgs) Handles CropMenu_Left.TextChanged
-        If IsNumeric(sender.text) Then
+        If IsNumeric(sender.text) AndAlso export IsNot Nothing Then
             export.croprectangle.X = sender.text
             viewcrop(export.croprectangle, PictureBox1, True, True)
         End If
