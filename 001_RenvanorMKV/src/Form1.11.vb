@@ -36,7 +36,10 @@ Partial Public Class Form1
         gradientBrush.Blend = bl
 
         e.Graphics.FillRectangle(gradientBrush, New RectangleF(0, 0, i, sender.ClientRectangle.height))
-        e.Graphics.DrawRectangle(New Pen(Color.FromArgb(255, 80, 105, 80)), New Rectangle(0, 0, sender.clientrectangle.width - 1, sender.ClientRectangle.height - 1))
+        gradientBrush.Dispose()
+        Using borderPen As New Pen(Color.FromArgb(255, 80, 105, 80))
+            e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, sender.clientrectangle.width - 1, sender.ClientRectangle.height - 1))
+        End Using
         Dim sizef As SizeF = e.Graphics.MeasureString(String.Format("{0:p}", i / sender.clientrectangle.width), Me.Font, sender.width)
         e.Graphics.DrawString(String.Format("{0:p}", i / sender.clientrectangle.width), Me.Font, Brushes.Black, (sender.width - sizef.Width) / 2, (sender.height - sizef.Height) / 2)
 
@@ -47,6 +50,7 @@ Partial Public Class Form1
         Dim c As Boolean = False
         Dim od As New OpenFileDialog
         Dim lfexp As routine.fileexport = Nothing
+        Dim flstream As Stream = Nothing
         Try
             Cursor = Cursors.WaitCursor
             FormActivate(False)
@@ -64,7 +68,7 @@ Partial Public Class Form1
 
             If od.ShowDialog = Windows.Forms.DialogResult.OK Then
                 If File.Exists(od.FileName) Then
-                    Dim flstream As Stream = File.OpenRead(od.FileName)
+                    flstream = File.OpenRead(od.FileName)
                     Dim flformatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
                     Dim extfile As String = Path.GetExtension(od.FileName)
                     If extfile = ".clmkv" Then ' chargement d'une liste
@@ -146,6 +150,7 @@ Partial Public Class Form1
                 Button6.Enabled = True
             End If
             lfexp = Nothing
+            If flstream IsNot Nothing Then flstream.Close()
 
         End Try
     End Sub

@@ -169,9 +169,11 @@ Partial Public Class Form1
 
                         Dim myBinaryFormatter As New BinaryFormatter()
 
-                        ofe = DirectCast(myBinaryFormatter.Deserialize(myStream), fileexport)
-
-                        myStream.Close()
+                        Try
+                            ofe = DirectCast(myBinaryFormatter.Deserialize(myStream), fileexport)
+                        Finally
+                            myStream.Close()
+                        End Try
 
                         If File.Exists(ofe.sourcefile) = False Then
                             MsgBox(String.Format("Fichier media introuvable '{0}'", ofe.sourcefile) & vbCrLf & "Le projet ne peut être chargé", MsgBoxStyle.Critical)
