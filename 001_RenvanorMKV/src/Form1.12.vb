@@ -175,7 +175,7 @@ Partial Public Class Form1
             Language_1.SelectedIndex = export.langage_Audio
             Language_2.SelectedIndex = export.langage_Audio2
 
-            If pisteaudio.Items.Count Then
+            If pisteaudio.Items.Count > 1 Then
                 Try
                     pisteaudio.SelectedIndex = IIf(export.IDtoListIndex(export.astream) > -1, export.IDtoListIndex(export.astream) + 0, 0)
                     PisteAudio2.SelectedIndex = IIf(export.IDtoListIndex(export.astream2) > -1, export.IDtoListIndex(export.astream2) + 0, 0)
@@ -338,14 +338,16 @@ Partial Public Class Form1
                     maj_export()
 
                     Dim format As New BinaryFormatter
-                    Dim fs As Stream = File.Create(SaveDialog.FileName)
+                    Using fs As Stream = File.Create(SaveDialog.FileName)
 
-                    format.Serialize(fs, export)
-                    fs.Close()
+                        format.Serialize(fs, export)
+                        fs.Close()
+                    End Using
 
                 End If
             Catch ex As Exception
                 wtrace(ex.Message)
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             Finally
                 Me.Cursor = Cursors.Default
                 FormActivate(True)
@@ -374,10 +376,11 @@ Partial Public Class Form1
 
 
                     Dim format As New BinaryFormatter
-                    Dim fs As Stream = File.Create(SaveDialog.FileName)
+                    Using fs As Stream = File.Create(SaveDialog.FileName)
 
-                    format.Serialize(fs, alljobs)
-                    fs.Close()
+                        format.Serialize(fs, alljobs)
+                        fs.Close()
+                    End Using
 
                 End If
             Catch ex As Exception
@@ -412,10 +415,11 @@ Partial Public Class Form1
             End If
 
             If File.Exists(source) Then
-                Dim fs As Stream = File.OpenRead(source)
-                Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-                alljobs = CType(formatter.Deserialize(fs), List(Of fileexport))
-                fs.Close()
+                Using fs As Stream = File.OpenRead(source)
+                    Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    alljobs = CType(formatter.Deserialize(fs), List(Of fileexport))
+                    fs.Close()
+                End Using
                 For Each item As fileexport In alljobs
                     If Not File.Exists(item.sourcefile) Then
                         MsgBox("Fichier media introuvable" & vbCrLf & "La liste de projet ne peut être chargé", MsgBoxStyle.Critical)
