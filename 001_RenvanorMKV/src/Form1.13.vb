@@ -150,6 +150,10 @@ Partial Public Class Form1
 
                 ti = Now
 
+                ' Modes come from the combo tags by position, not from the current selections.
+                fe.c_video_mode = video_CB_Tag(vi)
+                fe.c_audio_mode = audio_CB_Tag(ai)
+
                 Select Case fe.type_fichier
                     Case outmode.mp4
                         wtrace(String.Format("{0}", fe.destination.Replace(".mp4", String.Format(".v.{0}-a.{1}.mp4", fe.c_video_mode.ToString, fe.c_audio_mode.ToString))))
@@ -157,9 +161,6 @@ Partial Public Class Form1
                         wtrace(String.Format("{0}", fe.destination.Replace(".mkv", String.Format(".v.{0}-a.{1}.mkv", fe.c_video_mode.ToString, fe.c_audio_mode.ToString))))
                 End Select
 
-                ' Modes come from the combo tags by position, not from the current selections.
-                fe.c_video_mode = video_CB_Tag(vi)
-                fe.c_audio_mode = audio_CB_Tag(ai)
                 encode(fe, True)
 
                 tf = Now
@@ -319,6 +320,7 @@ Partial Public Class Form1
             ' The AviSynth frame is floor(seconds × fps) capped at FrameCount, minus one, never
             ' below 0. At 10.0 s and 25 fps that is 249.
             avs.Position = Math.Max(0, Math.Min(CDbl(avs.FrameCount), Math.Floor(timecode / (1 / export.v_FrameRate))) - 1)
+            bm1.Dispose()
             bm1 = DirectCast(avs, AvisynthWrapper.AvsFile).GetDraw()
             bm1.Save(String.Format("{0}AVS_{1}_{2}.png", fe.pathwork, avs.position, avs.position * (1 / export.v_FrameRate)), Imaging.ImageFormat.Png)
 
@@ -332,6 +334,7 @@ Partial Public Class Form1
             grfx = Nothing
             bm2.Save(String.Format("{0}DIF_{1}_{2}.png", fe.pathwork, avs.position, avs.position * (1 / export.v_FrameRate)), Imaging.ImageFormat.Png)
 
+            avs.Dispose()
             avs = Nothing
 
             'rendering
@@ -339,6 +342,8 @@ Partial Public Class Form1
             grfx.DrawImage(bm2, New Point(0, 0))
             grfx.Dispose()
             grfx = Nothing
+            bm1.Dispose()
+            bm2.Dispose()
         End If
 
 
