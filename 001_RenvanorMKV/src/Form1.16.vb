@@ -7,7 +7,9 @@ Partial Public Class Form1
     Private Sub Panel5_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel5.Paint
         Try
             e.Graphics.FillRectangle(Brushes.Red, New System.Drawing.RectangleF(1, 1, sender.bounds.width - 2, 17))
-            e.Graphics.DrawRectangle(New Pen(Color.FromArgb(255, 80, 105, 80)), New Rectangle(0, 0, sender.bounds.width - 1, 18))
+            Using pn As New Pen(Color.FromArgb(255, 80, 105, 80))
+                e.Graphics.DrawRectangle(pn, New Rectangle(0, 0, sender.bounds.width - 1, 18))
+            End Using
 
             If export Is Nothing = False Then
                 Dim size As Integer = CType(sender, Panel).Width - 2
@@ -27,24 +29,24 @@ Partial Public Class Form1
                 Dim pw As Integer = sender.bounds.width - 2
                 ' The bar is drawn one pixel row at a time over rows 1 to 17, the same area as the
                 ' red fill. The red shows only when export is Nothing.
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 177, 250, 178)), New System.Drawing.RectangleF(p, 1, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 132, 241, 133)), New System.Drawing.RectangleF(p, 2, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 107, 232, 109)), New System.Drawing.RectangleF(p, 3, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 103, 225, 106)), New System.Drawing.RectangleF(p, 4, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 100, 219, 103)), New System.Drawing.RectangleF(p, 5, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 96, 212, 101)), New System.Drawing.RectangleF(p, 6, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 92, 205, 98)), New System.Drawing.RectangleF(p, 7, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 88, 198, 95)), New System.Drawing.RectangleF(p, 8, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 85, 191, 92)), New System.Drawing.RectangleF(p, 9, pw, 1))
+                FillRow(e.Graphics, Color.FromArgb(255, 177, 250, 178), p, 1, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 132, 241, 133), p, 2, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 107, 232, 109), p, 3, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 103, 225, 106), p, 4, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 100, 219, 103), p, 5, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 96, 212, 101), p, 6, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 92, 205, 98), p, 7, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 88, 198, 95), p, 8, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 85, 191, 92), p, 9, pw)
 
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 22, 170, 37)), New System.Drawing.RectangleF(p, 10, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 24, 160, 38)), New System.Drawing.RectangleF(p, 11, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 27, 149, 38)), New System.Drawing.RectangleF(p, 12, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 29, 138, 39)), New System.Drawing.RectangleF(p, 13, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 32, 128, 40)), New System.Drawing.RectangleF(p, 14, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 32, 118, 40)), New System.Drawing.RectangleF(p, 15, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 36, 107, 41)), New System.Drawing.RectangleF(p, 16, pw, 1))
-                e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 43, 91, 45)), New System.Drawing.RectangleF(p, 17, pw, 1))
+                FillRow(e.Graphics, Color.FromArgb(255, 22, 170, 37), p, 10, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 24, 160, 38), p, 11, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 27, 149, 38), p, 12, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 29, 138, 39), p, 13, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 32, 128, 40), p, 14, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 32, 118, 40), p, 15, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 36, 107, 41), p, 16, pw)
+                FillRow(e.Graphics, Color.FromArgb(255, 43, 91, 45), p, 17, pw)
 
                 For Each it As ListViewItem In ListView2.Items
                     Dim c As Chapitre = CType(it.Tag, Chapitre)
@@ -92,17 +94,26 @@ Partial Public Class Form1
                     Case Else : e0 = Math.Ceiling(sender.bounds.width / duree * 60 * 20)
                 End Select
 
-                For x = 0 To sender.bounds.width - 2 Step e0
-                    e.Graphics.DrawLine(New Pen(Color.FromArgb(255, 80, 105, 80)), x, 19, x, 24)
-                Next
-                ' Stepping by e0 seldom lands on the right edge, so the end tick is drawn
-                ' separately.
-                e.Graphics.DrawLine(New Pen(Color.FromArgb(255, 80, 105, 80)), sender.bounds.width - 1, 19, sender.bounds.width - 1, 24)
+                Using pn As New Pen(Color.FromArgb(255, 80, 105, 80))
+                    For x = 0 To sender.bounds.width - 2 Step e0
+                        e.Graphics.DrawLine(pn, x, 19, x, 24)
+                    Next
+                    ' Stepping by e0 seldom lands on the right edge, so the end tick is drawn
+                    ' separately.
+                    e.Graphics.DrawLine(pn, sender.bounds.width - 1, 19, sender.bounds.width - 1, 24)
+                End Using
             End If
         Catch ex As Exception
             wtrace("Panel5->Paint() :: " & ex.Message)
         End Try
     End Sub
+
+    Private Sub FillRow(ByVal g As Graphics, ByVal c As Color, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer)
+        Using br As New SolidBrush(c)
+            g.FillRectangle(br, New System.Drawing.RectangleF(x, y, w, 1))
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Returns the chapter start in seconds, measured inside the kept selection, or -1 when it lies
     ''' outside every segment.
@@ -202,12 +213,12 @@ Partial Public Class Form1
             ' The Double step is converted to Long for the loop. The end is inclusive, so an exact
             ' division yields cr + 1 positions. For example, 1000 frames with cr = 4 gives 0, 250,
             ' 500, 750 and 1000.
-            For d As Long = 0 To export.duree_frame Step export.duree_frame / cr
+            For d As Long = 0 To export.duree_frame Step Math.Max(1L, CLng(export.duree_frame / cr))
                 Dim b As Boolean = False
                 For Each it As ListViewItem In ListView2.Items
                     ' A position where a chapter already starts is skipped, so running Générer
                     ' again adds no duplicates there.
-                    If it.Tag.debut = Math.Max(d, 0) Then
+                    If it.Tag.debut = New Chapitre("", d, d).debut Then
                         b = True
                         Exit For
                     End If

@@ -170,6 +170,10 @@ Public Class MkvJobsTests
         f.ListView2.Items.Clear()
         f.ChapterTextBox1.Text = "2"
         f.GénérerToolStripMenuItem.PerformClick()
+        ' Générer une seconde fois n'ajoute aucun chapitre là où il y en a déjà.
+        Dim generes As Integer = f.ListView2.Items.Count
+        f.GénérerToolStripMenuItem.PerformClick()
+        Assert.Equal(generes, f.ListView2.Items.Count)
         f.ListView2.Items.Add("hors").Tag = New Chapitre("hors", export.duration_s + 60.0, export.duration_s + 60.0)
         f.maj_export()
         export.type_fichier = outmode.matroska
