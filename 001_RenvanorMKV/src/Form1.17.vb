@@ -305,9 +305,11 @@ Partial Public Class Form1
 
                     bFormatter = New BinaryFormatter()
                     binaryWrite = File.Create(SaveFileDialog1.FileName)
-
-                    bFormatter.Serialize(binaryWrite, kk)
-                    binaryWrite.Close()
+                    Try
+                        bFormatter.Serialize(binaryWrite, kk)
+                    Finally
+                        binaryWrite.Close()
+                    End Try
                 End If
             Catch ex As Exception
                 wtrace(ex.Message)
@@ -335,9 +337,11 @@ Partial Public Class Form1
 
                 bFormatter = New BinaryFormatter()
                 binaryWrite = File.Create(filename)
-
-                bFormatter.Serialize(binaryWrite, kk)
-                binaryWrite.Close()
+                Try
+                    bFormatter.Serialize(binaryWrite, kk)
+                Finally
+                    binaryWrite.Close()
+                End Try
             Catch ex As Exception
                 wtrace(ex.Message)
             Finally
@@ -379,9 +383,11 @@ Partial Public Class Form1
 
                 Dim optionstream As New FileStream(source_file, FileMode.Open, FileAccess.Read, FileShare.Read)
                 Dim binaryformatter As New BinaryFormatter()
-                kk = CType(binaryformatter.Deserialize(optionstream), List(Of x264opts))
-
-                optionstream.Close()
+                Try
+                    kk = CType(binaryformatter.Deserialize(optionstream), List(Of x264opts))
+                Finally
+                    optionstream.Close()
+                End Try
                 Dim i As ListViewItem
                 Dim ii As ListViewItem
                 For Each so As x264opts In kk
