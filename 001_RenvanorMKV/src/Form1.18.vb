@@ -37,7 +37,7 @@ Partial Public Class Form1
                 Try
                     AVIview = Nothing
                     AVIview = open_avisynth(export.avs_preview)
-                    AVIview.Position = Math.Max(0, Math.Min(AVIview.FrameCount, CInt(pos / 10000.0R / (1 / export.v_FrameRate))))
+                    AVIview.Position = Math.Max(0, Math.Min(AVIview.FrameCount - 1, CInt(pos / 10000.0R / (1 / export.v_FrameRate))))
                     Try
                         TrackBar1.Value = AVIview.position
                     Catch Z As Exception
@@ -62,7 +62,6 @@ Partial Public Class Form1
         End If
         Label19.Visible = True
         ComboBox1.Visible = True
-        TrackBar1.Value = pos
     End Sub
     Private Sub DirectshowToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DirectshowToolStripMenuItem1.Click
         ComboBox1.SelectedIndex = 0
@@ -145,14 +144,17 @@ Partial Public Class Form1
 
                         Dim fileStreamOut As Stream = File.Create(sfd.FileName)
                         Dim soapFormatterOut As New SoapFormatter()
-                        soapFormatterOut.Serialize(fileStreamOut, CType(LV_Presets.SelectedItems(0).Tag, x264opts))
-
-                        fileStreamOut.Close()
+                        Try
+                            soapFormatterOut.Serialize(fileStreamOut, CType(LV_Presets.SelectedItems(0).Tag, x264opts))
+                        Finally
+                            fileStreamOut.Close()
+                        End Try
                     Else
                         Throw New RenvanorException("Tentative de sauvegarde d'un preset interne")
                     End If
                 Catch ex3 As Exception
                     wtrace(ex3.Message)
+                    MsgBox(sfd.FileName & " n'a pu être exporté", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Erreur d'exportation")
                 Finally
                     Me.Cursor = Cursors.Default
                     FormActivate(True)
@@ -186,9 +188,13 @@ Partial Public Class Form1
                     FormActivate(False)
 
                     Dim fileStreamIn As Stream = File.OpenRead(ofd.FileName)
-                    Dim soapFormatterIn As New SoapFormatter()
-                    Dim new_x264 As x264opts = CType(soapFormatterIn.Deserialize(fileStreamIn), x264opts)
-                    fileStreamIn.Close()
+                    Dim new_x264 As x264opts
+                    Try
+                        Dim soapFormatterIn As New SoapFormatter()
+                        new_x264 = CType(soapFormatterIn.Deserialize(fileStreamIn), x264opts)
+                    Finally
+                        fileStreamIn.Close()
+                    End Try
 
                     If new_x264.m_id = Guid.Empty Then new_x264.m_id = Guid.NewGuid
                     For Each l As ListViewItem In LV_Presets.Items
