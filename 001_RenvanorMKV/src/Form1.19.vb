@@ -243,17 +243,18 @@ Partial Public Class Form1
             sfd.Filter = "JPEG|*.jpg|Windows BMP|*.bmp|PNG|*.png|Tous|*.*" : sfd.FilterIndex = 0 : sfd.RestoreDirectory = True
             sfd.FileName = Path.GetFileNameWithoutExtension(String.Format("{0}#f{1}", export.source_base, timeframe))
             If sfd.ShowDialog = DialogResult.OK Then
-                Dim bufImage As Bitmap = framegrabber.grab(export.sourcefile, export.v_Width, export.v_Height, time)
-                ' FilterIndex is 1-based. JPEG (1) and "Tous" (4) both save as JPEG, whatever
-                ' extension was typed.
-                Select Case sfd.FilterIndex
-                    Case 2
-                        bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
-                    Case 3
-                        bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Png)
-                    Case Else
-                        bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
-                End Select
+                Using bufImage As Bitmap = framegrabber.grab(export.sourcefile, export.v_Width, export.v_Height, time)
+                    ' FilterIndex is 1-based. JPEG (1) and "Tous" (4) both save as JPEG, whatever
+                    ' extension was typed.
+                    Select Case sfd.FilterIndex
+                        Case 2
+                            bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                        Case 3
+                            bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Png)
+                        Case Else
+                            bufImage.Save(sfd.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    End Select
+                End Using
 
             End If
         Catch ex As Exception
