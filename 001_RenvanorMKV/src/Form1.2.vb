@@ -105,7 +105,7 @@ Partial Public Class Form1
                                                          IIf(mioa.channels <> "", String.Format("{0} ch. ", mioa.channels), "")))
                     mioa.StreamListIndex = idx
                     For Each lg As Langages In langues
-                        If lg.iso639_2 = mioa.LanguageTwoLetter Then
+                        If lg.iso639_1 = mioa.LanguageTwoLetter Then
                             Language_2.SelectedIndex = Language_2.Items.IndexOf(String.Format("{0} ({1})", lg.iso639_2, lg.Francais))
                             Exit For
                         End If
