@@ -166,27 +166,30 @@ Partial Public Class Form1
         ' Runs before the mode switch, so the clones below are taken from the updated export.
         Me.maj_export()
         _WindowState = Me.WindowState
-        Select Case mode_c
-            Case coding_mode.multi
-                wtrace(String.Format("Encodages multiples du fichier {0}", export.destination))
-                Encodage_Multiple(export.Clone)
-            Case coding_mode.intro
-                wtrace(String.Format("Encodage Intro du fichier {0}", export.destination))
-                Encodage_Intro(export.Clone)
-            Case coding_mode.synchro
-                wtrace(String.Format("Encodage Synchro du fichier {0}", export.destination))
-                Encodage_Synchro(export.Clone)
-            Case Else
-                wtrace(String.Format("Encodage du fichier {0}", export.destination))
-                encode(export, False)
-        End Select
-        keythreadexit = False
-        ToolStripStatusLabel1.Text = ""
-        gettimeposition_str()
-        ProgressBar1.Visible = False
-        TrackBar1.Visible = True
-        Me.Cursor = Cursors.Default
-        FormActivate(True)
+        Try
+            Select Case mode_c
+                Case coding_mode.multi
+                    wtrace(String.Format("Encodages multiples du fichier {0}", export.destination))
+                    Encodage_Multiple(export.Clone)
+                Case coding_mode.intro
+                    wtrace(String.Format("Encodage Intro du fichier {0}", export.destination))
+                    Encodage_Intro(export.Clone)
+                Case coding_mode.synchro
+                    wtrace(String.Format("Encodage Synchro du fichier {0}", export.destination))
+                    Encodage_Synchro(export.Clone)
+                Case Else
+                    wtrace(String.Format("Encodage du fichier {0}", export.destination))
+                    encode(export, False)
+            End Select
+        Finally
+            keythreadexit = False
+            ToolStripStatusLabel1.Text = ""
+            gettimeposition_str()
+            ProgressBar1.Visible = False
+            TrackBar1.Visible = True
+            Me.Cursor = Cursors.Default
+            FormActivate(True)
+        End Try
         end_coding_time = Now
         ' The time covers the whole method, including logging and UI setup, not only the
         ' encode.
