@@ -38,9 +38,9 @@ Partial Public Class Form1
                                 If PosStr.StartsWith("+") Then
                                     ' The timecode offset is its seconds plus minutes times 60
                                     ' plus an hour term, added to the current position in seconds.
-                                    pos = pos + (TimeValue(PosStr.Replace("+", "").Replace("-", "")).Second + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Minute) * 60) + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", ""))) * 3600))
+                                    pos = pos + (TimeValue(PosStr.Replace("+", "").Replace("-", "")).Second + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Minute) * 60) + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Hour) * 3600))
                                 Else
-                                    pos = pos - (TimeValue(PosStr.Replace("+", "").Replace("-", "")).Second + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Minute) * 60) + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", ""))) * 3600))
+                                    pos = pos - (TimeValue(PosStr.Replace("+", "").Replace("-", "")).Second + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Minute) * 60) + (Val(TimeValue(PosStr.Replace("+", "").Replace("-", "")).Hour) * 3600))
                                 End If
                             Else
                                 If PosStr.StartsWith("+") Then
@@ -58,7 +58,7 @@ Partial Public Class Form1
                             hr = p_MediaPosition.put_CurrentPosition(Math.Max(0, Math.Min(pos, get_duration())))
                         Else
                             If rgexsmpte.IsMatch(PosStr) Then
-                                pos = (TimeValue(PosStr).Second + (Val(TimeValue(PosStr).Minute) * 60) + (Val(TimeValue(PosStr)) * 3600))
+                                pos = (TimeValue(PosStr).Second + (Val(TimeValue(PosStr).Minute) * 60) + (Val(TimeValue(PosStr).Hour) * 3600))
                             Else
                                 pos = ((Val(PosStr) * 1 / (CDbl(export.v_FrameRate))))
                             End If
@@ -82,7 +82,7 @@ Partial Public Class Form1
                         ElseIf rgexsmpte.IsMatch(PosStr) Then
                             ' Seconds divided by the frame duration give a frame index; at 25 fps,
                             ' 10 seconds becomes frame 250.
-                            pos = (TimeValue(PosStr).Second + (Val(TimeValue(PosStr).Minute) * 60) + (Val(TimeValue(PosStr)) * 3600)) / (1 / (CDbl(export.v_FrameRate)))
+                            pos = (TimeValue(PosStr).Second + (Val(TimeValue(PosStr).Minute) * 60) + (Val(TimeValue(PosStr).Hour) * 3600)) / (1 / (CDbl(export.v_FrameRate)))
                         Else
                             pos = Val(PosStr)
                         End If
