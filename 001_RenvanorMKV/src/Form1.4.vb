@@ -384,6 +384,7 @@ Partial Public Class Form1
 
             calc_debit.debit_video = Val(sender.text)
             calc_debit.debit_audio = Val(DebitAudio.Text)
+            calc_debit.debit_audio2 = 0
             calc_debit.lvi = export
             calc_debit.ShowDialog()
             If calc_debit.debit_video > -1 Then

@@ -246,6 +246,8 @@ Partial Public Class Form1
 
         ' Val reads the leading number of the text and gives 0 when there is none.
         calc_debit.debit_video = Val(DebitBitrate.Text)
+        calc_debit.debit_audio = 0
+        calc_debit.debit_audio2 = 0
 
         If export IsNot Nothing Then
             If export.astream > -1 Then
@@ -370,7 +372,7 @@ Partial Public Class Form1
                     ' Pixels per 10-second tick: width / (seconds / 10). Example: width 500 px,
                     ' 15000 frames at 25 fps = 600 s = 60 ticks, about 8.3 px, so ticks fall every
                     ' 250 frames (10 s); at 1 px or less they fall every 100 s.
-                    Dim tickfreq As Double = .Width / (.Maximum / fe.v_FrameRate * 10)
+                    Dim tickfreq As Double = .Width / (.Maximum / fe.v_FrameRate / 10)
                     If tickfreq > 1 Then
                         .TickFrequency = fe.v_FrameRate * 10
                     Else
