@@ -18,12 +18,12 @@ Partial Public Class Form1
             wtrace("Caractères erronés " & sender.text)
         End If
 
-        Dim myframeout As Long
+        Dim myframeout As Double
         For Each item As ListViewItem In ListView1.SelectedItems
             ' The edited point is written back into Tag so the change is kept even if SyncPoint is
             ' a structure.
             Dim myitem As SyncPoint = item.Tag
-            Long.TryParse(sender.text, myframeout)
+            myframeout = Val(sender.text)
             myitem.FinFromFrame = myframeout
             item.Tag = myitem
             refresh_item(item)
@@ -148,12 +148,14 @@ Partial Public Class Form1
 
         Dim myitem As ListViewItem
         myitem = ListView1.Items.Add(get_framepos)
+        Dim myduration As Double = get_duration
+        If useVFW And (Not AVIview Is Nothing) Then myduration = myduration / export.v_FrameRate
         ' The Shift-only click keeps the export delay. Any other click creates the point with no
         ' delay. The start is one frame before the current position.
         If ModifierKeys = Keys.Shift Then
-            myitem.Tag = New SyncPoint(get_currentpos - (1 / export.v_FrameRate), get_duration - (1 / export.v_FrameRate), export.Delay, export.v_FrameRate, export.v_FrameCount)
+            myitem.Tag = New SyncPoint(get_currentpos - (1 / export.v_FrameRate), myduration - (1 / export.v_FrameRate), export.Delay, export.v_FrameRate, export.v_FrameCount)
         Else
-            myitem.Tag = New SyncPoint(get_currentpos - (1 / export.v_FrameRate), get_duration - (1 / export.v_FrameRate), 0, export.v_FrameRate, export.v_FrameCount)
+            myitem.Tag = New SyncPoint(get_currentpos - (1 / export.v_FrameRate), myduration - (1 / export.v_FrameRate), 0, export.v_FrameRate, export.v_FrameCount)
         End If
 
         ListView1.SelectedItems.Clear()
@@ -287,6 +289,7 @@ Partial Public Class Form1
         ByVal e As System.EventArgs _
     ) Handles FrameDelay.DoubleClick
 
+        If export Is Nothing Then Exit Sub
         sender.text = export.Delay
     End Sub
 
@@ -351,6 +354,7 @@ Partial Public Class Form1
     ) Handles ListView1.MouseClick
 
         ' Loads the first selected point into the edit boxes.
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
         FrameIn.Text = CType(sender.selecteditems(0).tag, SyncPoint).DebutToFrame
         FrameOut.Text = CType(sender.selecteditems(0).tag, SyncPoint).FinToFrame
         FrameDelay.Text = CType(sender.selecteditems(0).tag, SyncPoint).delay
