@@ -9,7 +9,9 @@ Partial Public Class Form1
             Dim position_x As Long
 
             g.FillRectangle(Brushes.Red, New RectangleF(1, 1, sender.bounds.width - 2, Panel1.Height - 2))
-            e.Graphics.DrawRectangle(New Pen(Color.FromArgb(255, 80, 105, 80)), New Rectangle(0, 0, sender.bounds.width - 1, 18))
+            Using pn As New Pen(Color.FromArgb(255, 80, 105, 80))
+                e.Graphics.DrawRectangle(pn, New Rectangle(0, 0, sender.bounds.width - 1, 18))
+            End Using
             If Not IsNothing(export) Then
                 '---slice
                 Dim slice_largeur As Integer = sender.Width - 2
@@ -27,23 +29,23 @@ Partial Public Class Form1
                     slice_fin_x = CType(Math.Ceiling(((CType(s.Tag, routine.SyncPoint).FinToFrame) - CType(s.Tag, routine.SyncPoint).DebutToFrame) / slice_position_x * slice_largeur), Integer)
                     ' Seventeen one-pixel rows at y = 1 to 17 draw the vertical gradient inside
                     ' the 18 px band outlined above.
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 177, 250, 178)), New RectangleF(slice_start_x, 1, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 132, 241, 133)), New RectangleF(slice_start_x, 2, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 107, 232, 109)), New RectangleF(slice_start_x, 3, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 103, 225, 106)), New RectangleF(slice_start_x, 4, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 100, 219, 103)), New RectangleF(slice_start_x, 5, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 96, 212, 101)), New RectangleF(slice_start_x, 6, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 92, 205, 98)), New RectangleF(slice_start_x, 7, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 88, 198, 95)), New RectangleF(slice_start_x, 8, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 85, 191, 92)), New RectangleF(slice_start_x, 9, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 22, 170, 37)), New RectangleF(slice_start_x, 10, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 24, 160, 38)), New RectangleF(slice_start_x, 11, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 27, 149, 38)), New RectangleF(slice_start_x, 12, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 29, 138, 39)), New RectangleF(slice_start_x, 13, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 32, 128, 40)), New RectangleF(slice_start_x, 14, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 32, 118, 40)), New RectangleF(slice_start_x, 15, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 36, 107, 41)), New RectangleF(slice_start_x, 16, slice_fin_x, 1))
-                    e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 43, 91, 45)), New RectangleF(slice_start_x, 17, slice_fin_x, 1))
+                    FillRow(e.Graphics, Color.FromArgb(255, 177, 250, 178), slice_start_x, 1, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 132, 241, 133), slice_start_x, 2, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 107, 232, 109), slice_start_x, 3, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 103, 225, 106), slice_start_x, 4, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 100, 219, 103), slice_start_x, 5, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 96, 212, 101), slice_start_x, 6, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 92, 205, 98), slice_start_x, 7, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 88, 198, 95), slice_start_x, 8, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 85, 191, 92), slice_start_x, 9, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 22, 170, 37), slice_start_x, 10, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 24, 160, 38), slice_start_x, 11, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 27, 149, 38), slice_start_x, 12, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 29, 138, 39), slice_start_x, 13, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 32, 128, 40), slice_start_x, 14, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 32, 118, 40), slice_start_x, 15, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 36, 107, 41), slice_start_x, 16, slice_fin_x)
+                    FillRow(e.Graphics, Color.FromArgb(255, 43, 91, 45), slice_start_x, 17, slice_fin_x)
                 Next s
                 '---til
                 Dim til_start_x As Integer
@@ -67,27 +69,31 @@ Partial Public Class Form1
                 Next
             End If
             Dim tick_space = 0
-            ' The ratio is roughly the video length in minutes, because the width divided by
-            ' pixels per minute gives minutes. Under 10 minutes there is a tick every minute, up
-            ' to 50 every 5, up to 200 every 10, and beyond that every 20. Exactly 50 falls in the
-            ' 5-minute branch because it is tested first. Example: width 600 and duration 1800 s
-            ' give 20 px per minute and a ratio of 30, so ticks are 100 px apart.
-            If CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) < 10 Then
-                tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 1)
-            ElseIf CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) >= 10 And CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) <= 50 Then
-                tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 5)
-            ElseIf CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) >= 50 And CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) <= 200 Then
-                tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 10)
-            Else
-                tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 20)
-            End If
-            '-----
-            For x As Integer = 0 To sender.bounds.width Step CInt(tick_space)
-                e.Graphics.DrawLine(New Pen(Color.FromArgb(255, 80, 105, 80)), x, 19, x, 24)
-            Next
-            ' The stepped loop may not land on the last column, so the right edge always gets its
-            ' own tick.
-            e.Graphics.DrawLine(New Pen(Color.FromArgb(255, 80, 105, 80)), sender.bounds.width - 1, 19, sender.bounds.width - 1, 24)
+            Using tick_pen As New Pen(Color.FromArgb(255, 80, 105, 80))
+                If Not IsNothing(export) Then
+                    ' The ratio is roughly the video length in minutes, because the width divided by
+                    ' pixels per minute gives minutes. Under 10 minutes there is a tick every minute, up
+                    ' to 50 every 5, up to 200 every 10, and beyond that every 20. Exactly 50 falls in the
+                    ' 5-minute branch because it is tested first. Example: width 600 and duration 1800 s
+                    ' give 20 px per minute and a ratio of 30, so ticks are 100 px apart.
+                    If CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) < 10 Then
+                        tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 1)
+                    ElseIf CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) >= 10 And CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) <= 50 Then
+                        tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 5)
+                    ElseIf CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) >= 50 And CInt(sender.bounds.width / Math.Ceiling((sender.bounds.width / export.duration_s) * 60)) <= 200 Then
+                        tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 10)
+                    Else
+                        tick_space = Math.Ceiling(((sender.bounds.width / export.duration_s) * 60) * 20)
+                    End If
+                    '-----
+                    For x As Integer = 0 To sender.bounds.width Step CInt(tick_space)
+                        e.Graphics.DrawLine(tick_pen, x, 19, x, 24)
+                    Next
+                End If
+                ' The stepped loop may not land on the last column, so the right edge always gets its
+                ' own tick.
+                e.Graphics.DrawLine(tick_pen, sender.bounds.width - 1, 19, sender.bounds.width - 1, 24)
+            End Using
         Catch ex As Exception
             ' Any exception ends the rest of this paint pass and is only traced.
             wtrace("Panel1->Paint() :: " & ex.Message)
