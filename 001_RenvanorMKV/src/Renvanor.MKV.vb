@@ -8,6 +8,7 @@ Partial Public Class Form1
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         'crop click
+        If export Is Nothing Then Exit Sub
         If Not (p_GraphBuilder Is Nothing) And Not (export Is Nothing) Then
             Dim hr As New Integer
             Dim o_pos As Double
@@ -34,6 +35,7 @@ Partial Public Class Form1
         If forceview = False Then Exit Sub
         Static lastFrame As Bitmap
         Static lastTrackValue As Double
+        Static lastSource As String
         Dim croppedWidth As Integer
         Dim namedepart As Integer = 0
         Dim croppedHeight As Integer
@@ -46,18 +48,20 @@ Partial Public Class Form1
         Dim o_pos As Double
         ' The grabbed frame is cached across calls and grabbed again only when the trackbar has
         ' moved or nothing is cached yet.
-        If TrackBar1.Value <> lastTrackValue Or lastFrame Is Nothing Then
+        If TrackBar1.Value <> lastTrackValue Or lastFrame Is Nothing Or lastSource <> export.sourcefile Then
             If p_GraphBuilder Is Nothing Then
-                o_pos = TrackBar1.Value / 2
+                o_pos = TrackBar1.Value
             Else
                 p_MediaPosition.get_CurrentPosition(o_pos)
             End If
             lastFrame = grab(export.sourcefile, export.v_Width, export.v_Height, o_pos)
             lastTrackValue = TrackBar1.Value
+            lastSource = export.sourcefile
         End If
 
         ' If grab returned nothing, the method exits and the current image stays.
         If lastFrame Is Nothing Then
+            targetimage.Dispose()
             Exit Sub
         End If
         ' The overlay is painted on a new bitmap, so the cached frame stays unmarked for later
@@ -77,12 +81,13 @@ Partial Public Class Form1
             o_img.FillRectangle(dimmedBrush, 0, rect.Top, rect.Left, rect.Bottom - rect.Top)
             o_img.FillRectangle(dimmedBrush, 0, rect.Bottom, sourceimage.Width, sourceimage.Height - rect.Bottom)
             o_img.FillRectangle(dimmedBrush, rect.Right, rect.Top, sourceimage.Width - rect.Right, rect.Bottom - rect.Top)
+            dimmedBrush.Dispose()
         End If
         Dim hr As Integer = 0
         If Not (p_GraphBuilder Is Nothing) Then
-            DsError.ThrowExceptionForHR(hr)
             ' Hides the DirectShow video window so that the picture box image shows in its place.
             hr = p_VideoWindow.put_Visible(OABool.False)
+            DsError.ThrowExceptionForHR(hr)
         End If
         Dim targetx, targety As Integer
         If Not (p_GraphBuilder Is Nothing) Then
@@ -104,7 +109,10 @@ Partial Public Class Form1
         ' 60.
         namedepart = Math.Ceiling((pbox.height - croppedHeight) / 2)
         graphic.DrawImage(sourceimage, 0, namedepart, croppedWidth, croppedHeight)
+        Dim oldImage As Image = pbox.Image
         pbox.Image = targetimage
+        If oldImage IsNot Nothing Then oldImage.Dispose()
+        sourceimage.Dispose()
         o_img.Dispose()
         o_img = Nothing
         graphic.Dispose()
@@ -279,7 +287,7 @@ Partial Public Class Form1
                 Dim hr As Integer = p_MediaPosition.put_CurrentPosition(Val(sender.text) * 1 / export.v_FrameRate)
                 Try
                     Dim minitrack As Long
-                    Long.TryParse(Val(sender.text) * 1 / export.v_FrameRate * 10000, minitrack)
+                    minitrack = CLng(Val(sender.text) * 1 / export.v_FrameRate * 10000)
                     ' Capped at Maximum so that a frame past the end moves the trackbar to its
                     ' end.
                     TrackBar1.Value = Math.Min(minitrack, TrackBar1.Maximum)
@@ -299,7 +307,7 @@ Partial Public Class Form1
                 End If
             End If
         Catch ex As Exception
-
+            wtrace(String.Format("FrameOut_DoubleClick {0}", ex.Message))
         End Try
     End Sub
 
