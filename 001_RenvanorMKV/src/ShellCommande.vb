@@ -51,26 +51,32 @@ Public Class ShellCommande
         myprocess.StartInfo.CreateNoWindow = True
 
         myprocess.StartInfo.UseShellExecute = False
-        Select Case outmode
-            Case typeofout.err
-                myprocess.StartInfo.RedirectStandardOutput = False
-                myprocess.StartInfo.RedirectStandardError = True
-                myprocess.Start()
-                myprocess.PriorityClass = ProcessPriorityClass.Normal
-                AddHandler myprocess.ErrorDataReceived, AddressOf SortieProcessus
-                myprocess.BeginErrorReadLine()
-                myprocess.WaitForExit()
-                RemoveHandler myprocess.ErrorDataReceived, AddressOf SortieProcessus
-            Case typeofout.standard
-                myprocess.StartInfo.RedirectStandardOutput = True
-                myprocess.StartInfo.RedirectStandardError = False
-                myprocess.Start()
-                myprocess.PriorityClass = ProcessPriorityClass.Normal
-                AddHandler myprocess.OutputDataReceived, AddressOf SortieProcessus
-                myprocess.BeginOutputReadLine()
-                myprocess.WaitForExit()
-                RemoveHandler myprocess.OutputDataReceived, AddressOf SortieProcessus
-        End Select
+        Try
+            Select Case outmode
+                Case typeofout.err
+                    myprocess.StartInfo.RedirectStandardOutput = False
+                    myprocess.StartInfo.RedirectStandardError = True
+                    myprocess.Start()
+                    myprocess.PriorityClass = ProcessPriorityClass.Normal
+                    AddHandler myprocess.ErrorDataReceived, AddressOf SortieProcessus
+                    myprocess.BeginErrorReadLine()
+                    myprocess.WaitForExit()
+                    RemoveHandler myprocess.ErrorDataReceived, AddressOf SortieProcessus
+                Case typeofout.standard
+                    myprocess.StartInfo.RedirectStandardOutput = True
+                    myprocess.StartInfo.RedirectStandardError = False
+                    myprocess.Start()
+                    myprocess.PriorityClass = ProcessPriorityClass.Normal
+                    AddHandler myprocess.OutputDataReceived, AddressOf SortieProcessus
+                    myprocess.BeginOutputReadLine()
+                    myprocess.WaitForExit()
+                    RemoveHandler myprocess.OutputDataReceived, AddressOf SortieProcessus
+            End Select
+        Catch ex As Exception
+            routine.wtrace(ex.Message)
+        Finally
+            myprocess.Dispose()
+        End Try
 
         myprocess = Nothing
 
@@ -99,19 +105,17 @@ Public Class ShellCommande
     Private Sub SortieProcessus(ByVal sendingProcess As Object, ByVal outLine As DataReceivedEventArgs)
 
         Try
-            Dim processList As Process()
-            Dim myProcess As Process
-
             If Not (String.IsNullOrEmpty(outLine.Data)) Then
-                outputBlock.Invoke(New SetTextHandler(AddressOf SetText), outLine.Data)
+                If TypeOf outputBlock Is ToolStripItem Then
+                    CType(outputBlock, ToolStripItem).Owner.Invoke(New SetTextHandler(AddressOf SetText), outLine.Data)
+                Else
+                    outputBlock.Invoke(New SetTextHandler(AddressOf SetText), outLine.Data)
+                End If
             End If
 
             SyncLock accesslock
                 If endthread = True Then
-                    processList = Process.GetProcessesByName("ffmpeg")
-                    For Each myProcess In processList
-                        myProcess.Kill()
-                    Next
+                    CType(sendingProcess, Process).Kill()
                 End If
             End SyncLock
         Catch

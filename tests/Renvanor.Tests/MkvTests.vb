@@ -119,7 +119,12 @@ Public Class MkvTests
                                Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.Escape))
                            End Sub
         t.Start()
-        Convertir(f)
+        ' Un ffmpeg d'un autre programme tourne pendant ce temps : l'arrêt ne le touche pas.
+        Using autre As Process = Process.Start(New ProcessStartInfo("ffmpeg", "-v quiet -re -f lavfi -i nullsrc -t 60 -f null -") With {.UseShellExecute = False})
+            Convertir(f)
+            Assert.False(autre.HasExited)
+            autre.Kill()
+        End Using
         Assert.False(File.Exists(export.destination))
         Assert.Equal("Erreur", f.Batch_LV.Items(f.Batch_LV.Items.Count - 1).SubItems(1).Text)
     End Sub
