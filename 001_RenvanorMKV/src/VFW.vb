@@ -144,7 +144,6 @@ Public Class VFW
             Else
                 If iICINFO(j).fccType <> VFW.mmioStringToFOURCC("vidc", 0) Then
                     'no codec
-                    VFW.ICClose(h)
                 Else
 
                     Dim strl As Integer = Len(iICINFO(j))
@@ -175,6 +174,7 @@ Public Class VFW
         lpfccHandler = VFW.mmioStringToFOURCC("xvid", VFW.MMIO.TOUPPER)
         hic = VFW.ICOpen(lpfccType, lpfccHandler, VFW.ICMODE.QUERY)
         VFW.ICGetInfo(hic, myICINFO, Len(myICINFO))
+        VFW.ICClose(hic)
 
     End Sub
 
