@@ -9,13 +9,13 @@ Class Web_update
 
     ' Get If Your connected
     Private Declare Function InternetGetConnectedState Lib "wininet" _
-    (ByRef conn As Long, ByVal val As Long) As Boolean
+    (ByRef conn As Integer, ByVal val As Integer) As Boolean
     ' End
 
     Shared Sub Main()
 
         ' Get If Your connected
-        Dim Conn As Long
+        Dim Conn As Integer
         If Not If(Environment.OSVersion.Platform = PlatformID.Win32NT, InternetGetConnectedState(Conn, 0), My.Computer.Network.IsAvailable) Then Exit Sub
         ' End
 
@@ -58,13 +58,19 @@ Class Web_update
 
         strReader = New StreamReader(routine.GetTempDir_Windows() & "version.txt")
 
-        Dim i As Int32
-        i = CInt(strReader.ReadToEnd().Replace(".", "").Substring(0, 4))
-        strReader.Close()
+        Dim remoteVersion As Version = Nothing
+        Try
+            remoteVersion = New Version(Text.RegularExpressions.Regex.Match(strReader.ReadToEnd(), "\d+(\.\d+)+").Value)
+        Catch ex As Exception
+            routine.wtrace(ex)
+        Finally
+            strReader.Close()
+        End Try
+        If remoteVersion Is Nothing Then Exit Sub
 
         ' End
 
-		If i > CInt(String.Format("{0}", My.Application.Info.Version.ToString).Replace(".", "")) Then
+		If remoteVersion > My.Application.Info.Version Then
             Try
                 Dialog2.ShowDialog()
             Catch ex As Exception
