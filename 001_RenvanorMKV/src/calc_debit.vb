@@ -208,6 +208,7 @@ Public Class calc_debit
                 blockdebit = False
             End If
         Catch
+            blockdebit = False
         End Try
     End Sub
 
@@ -224,6 +225,7 @@ Public Class calc_debit
                 blocktaille = False
             End If
         Catch
+            blocktaille = False
         End Try
     End Sub
 
