@@ -65,7 +65,7 @@ Public Module DShow
             wtrace(String.Format("Get_Volume() = {0}", ex.Message))
         Finally
             ReleaseObjet(p_BasicAudio)
-            p_GraphBuilder = Nothing
+            ReleaseObjet(r)
             ReleaseObjet(p_GraphBuilder)
             p_GraphBuilder = Nothing
         End Try
@@ -135,6 +135,10 @@ Public Module DShow
                 ' For a 640x480 box and a 16:9 source, 640/1.778 = 360, so d = 120 and e = 60,
                 ' which centres a 360-high window with 60 px bands.
                 Dim d As Integer = CInt(rc_pbox.Bottom - rc_pbox.Top - ((rc_pbox.Right - rc_pbox.Left) / capture_ratio))
+                ' When the box is wider than the picture, w is the width to trim instead and the
+                ' video is centred horizontally.
+                Dim w As Integer = 0
+                If d < 0 Then w = CInt(rc_pbox.Right - rc_pbox.Left - ((rc_pbox.Bottom - rc_pbox.Top) * capture_ratio)) : d = 0
                 Dim e As Integer = CInt(d / 2)
                 With p_VideoWindow
                     ' Graph events are posted to the picture box window as Form1.WM_GRAPHNOTIFY.
@@ -148,9 +152,9 @@ Public Module DShow
                     ' it from painting over sibling and child windows.
                     iok = .put_WindowStyle(CInt(WindowStyle.Child Or WindowStyle.ClipSiblings Or WindowStyle.ClipChildren))
                     DsError.ThrowExceptionForHR(iok)
-                    iok = .SetWindowPosition(rc_pbox.Left, rc_pbox.Top, rc_pbox.Width, (rc_pbox.Height - d))
+                    iok = .SetWindowPosition(rc_pbox.Left, rc_pbox.Top, rc_pbox.Width - w, (rc_pbox.Height - d))
                     DsError.ThrowExceptionForHR(iok)
-                    iok = .put_Left(0)
+                    iok = .put_Left(CInt(w / 2))
                     DsError.ThrowExceptionForHR(iok)
                     iok = .put_Top(CInt(e))
                     DsError.ThrowExceptionForHR(iok)
@@ -286,7 +290,7 @@ Public Module DShow
     ''' <summary>
     ''' Builds the graph filter by filter: source or splitter, video decoder, then VMR9, VMR7 or the
     ''' plain Video Renderer, whichever is present, and audio through a decoder to DirectSound.
-    ''' Exceptions are swallowed and the graph is returned in any case.
+    ''' After an exception, it is logged, the graph is released and Nothing is returned.
     ''' </summary>
     Public Function viewfile_Manuel(ByVal Source As String, ByVal pbox As PictureBox, ByVal tbr As TrackBar) As IFilterGraph2
         Dim hr As Integer
@@ -296,7 +300,7 @@ Public Module DShow
 
         Dim p_GraphBuilder As DirectShowLib.IFilterGraph2 = New DirectShowLib.FilterGraph
 
-        p_MediaCtrl = New DirectShowLib.FilterGraph
+        p_MediaCtrl = p_GraphBuilder
         p_MediaEvent = p_GraphBuilder
         p_VideoWindow = p_GraphBuilder
         p_MediaPosition = p_GraphBuilder
@@ -489,12 +493,14 @@ Public Module DShow
             p_BasicVideo = p_GraphBuilder
             FilterGraphTools.listfilter(p_GraphBuilder)
 
-            hr = p_VideoWindow.put_Owner(pbox.Handle)
-            DsError.ThrowExceptionForHR(hr)
-            hr = p_VideoWindow.put_MessageDrain(pbox.Handle)
-            DsError.ThrowExceptionForHR(hr)
-            hr = p_VideoWindow.put_WindowStyle(CInt(WindowStyle.Child Or WindowStyle.ClipSiblings Or WindowStyle.ClipChildren))
-            DsError.ThrowExceptionForHR(hr)
+            If Not IsVMR9Present() AndAlso Not IsVMR7Present() Then
+                hr = p_VideoWindow.put_Owner(pbox.Handle)
+                DsError.ThrowExceptionForHR(hr)
+                hr = p_VideoWindow.put_MessageDrain(pbox.Handle)
+                DsError.ThrowExceptionForHR(hr)
+                hr = p_VideoWindow.put_WindowStyle(CInt(WindowStyle.Child Or WindowStyle.ClipSiblings Or WindowStyle.ClipChildren))
+                DsError.ThrowExceptionForHR(hr)
+            End If
             p_VideoWindow.put_Visible(True)
             Dim dDurée As Double
             p_MediaPosition.get_Duration(dDurée)
@@ -503,7 +509,9 @@ Public Module DShow
             FilterGraphTools.SaveGraphFile(p_GraphBuilder, Source)
             p_MediaEvent.WaitForCompletion(-1, evCode)
         Catch ex As Exception
-
+            wtrace(String.Format("Exception viewfile_manuel() = {0}", ex.Message))
+            Release_Viewer()
+            p_GraphBuilder = Nothing
         Finally
             ' Only the local filter references are released here. The graph keeps its own
             ' references to the filters added to it.
@@ -528,7 +536,7 @@ Public Module DShow
 
         Dim hr As Integer
         Dim p_GraphBuilder As IFilterGraph2 = New FilterGraph
-        Dim p_MediaCtrl As IMediaControl = New FilterGraph
+        Dim p_MediaCtrl As IMediaControl = p_GraphBuilder
         Dim p_MediaEvent As IMediaEvent = p_GraphBuilder
         Dim p_VideoWindow As IVideoWindow = p_GraphBuilder
         Dim p_SourceFilter As IBaseFilter
@@ -545,6 +553,7 @@ Public Module DShow
 
         ' The MPEG-2 chain is wired only when the demultiplexer class is registered.
         If IsThisComObjectInstalled(GetType(MPEG2Demultiplexer).GUID) Then
+            ReleaseObjet(p_Demux)
             p_Demux = FilterGraphTools.AddFilterByName(p_GraphBuilder, _
             FilterCategory.LegacyAmFilterCategory, "MPEG-2 Demultiplexer")
 
@@ -578,6 +587,8 @@ Public Module DShow
         ReleaseObjet(p_SourceFilter)
         ReleaseObjet(p_Demux)
         ReleaseObjet(p_Decoder)
+        ReleaseObjet(p_Mixer)
+        ReleaseObjet(p_Renderer)
         ReleaseObjet(p_VideoWindow)
         ReleaseObjet(p_MediaEvent)
         ReleaseObjet(p_MediaCtrl)
