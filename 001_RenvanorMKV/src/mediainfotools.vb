@@ -92,9 +92,9 @@ Public Module mediainfotools
                 ' element; both fall through to the section-name branch.
                 arFile = blocInfo.Replace(vbLf, "").Replace(vbCr, "").Split(":", 2, StringSplitOptions.RemoveEmptyEntries)
                 If arFile.Length > 1 Then
-                    ' A label already stored under its untranslated name in the same section is
-                    ' skipped, so the first value is kept.
-                    If myhash.ContainsKey(IIf(nameBloc.Length > 0, nameBloc & "::", "") & arFile(0).TrimStart().TrimEnd) = True Then Continue For
+                    ' A label already stored in the same section, under its French name when it has
+                    ' one, is skipped, so the first value is kept.
+                    If myhash.ContainsKey(IIf(nameBloc.Length > 0, nameBloc & "::", "") & If(dico.ContainsKey(arFile(0).TrimStart.TrimEnd.ToLower), dico(arFile(0).TrimStart.TrimEnd.ToLower), arFile(0).TrimStart().TrimEnd)) = True Then Continue For
                     If dico.ContainsKey(arFile(0).TrimStart.TrimEnd.ToLower) Then
                         ' Known labels are stored under their French name, for example
                         ' "Video::Largeur" with the value "1 920 pixels".
@@ -179,110 +179,113 @@ Public Module mediainfotools
         Dim MI As MediaInfo = New MediaInfo
         Dim Version As String = MI.Option_("Info_Version", "0.7.0.0;MediaInfoDLL_Example_MSVB;0.7.0.0")
         Dim Handle As IntPtr = MI.Open(source)
+        Try
 
-        If trackStatsContainer Is Nothing Then trackStatsContainer = New List(Of MediaInfoAudioTrack)
+            If trackStatsContainer Is Nothing Then trackStatsContainer = New List(Of MediaInfoAudioTrack)
 
-        Dim trackCount As Integer = MI.Count_Get(StreamKind.Audio)
+            Dim trackCount As Integer = MI.Count_Get(StreamKind.Audio)
 
-        If trackCount > 0 Then
-            For i As Integer = 0 To trackCount - 1
-                Dim trackStats As MediaInfoAudioTrack = New MediaInfoAudioTrack
+            If trackCount > 0 Then
+                For i As Integer = 0 To trackCount - 1
+                    Dim trackStats As MediaInfoAudioTrack = New MediaInfoAudioTrack
 
-                trackStats.stream = i
-                trackStats.id = String.Format("{0}", Val(MI.Get_(StreamKind.Audio, i, "ID")))
-                trackStats.Format = MI.Get_(StreamKind.Audio, i, "Format")
-                trackStats.Format_Commercial = MI.Get_(StreamKind.Audio, i, "Format_Commercial")
-                trackStats.Codec = MI.Get_(StreamKind.Audio, i, "Codec/String")
-                trackStats.Title = MI.Get_(StreamKind.Audio, i, "Title")
+                    trackStats.stream = i
+                    trackStats.id = String.Format("{0}", Val(MI.Get_(StreamKind.Audio, i, "ID")))
+                    trackStats.Format = MI.Get_(StreamKind.Audio, i, "Format")
+                    trackStats.Format_Commercial = MI.Get_(StreamKind.Audio, i, "Format_Commercial")
+                    trackStats.Codec = MI.Get_(StreamKind.Audio, i, "Codec/String")
+                    trackStats.Title = MI.Get_(StreamKind.Audio, i, "Title")
 
-                ' recuperation du delay
-                Dim delay As String = MI.Get_(StreamKind.Audio, i, "Delay")
-                ' Delay and Video_Delay are added together, each only when numeric. For example
-                ' 100 and -40 give 60. When neither is numeric, Delay keeps its initial value.
-                If IsNumeric(delay) Then
-                    trackStats.Delay = CInt(delay)
-                End If
+                    ' recuperation du delay
+                    Dim delay As String = MI.Get_(StreamKind.Audio, i, "Delay")
+                    ' Delay and Video_Delay are added together, each only when numeric. For example
+                    ' 100 and -40 give 60. When neither is numeric, Delay keeps its initial value.
+                    If IsNumeric(delay) Then
+                        trackStats.Delay = CInt(delay)
+                    End If
 
-                delay = MI.Get_(StreamKind.Audio, i, "Video_Delay")
-                If IsNumeric(delay) Then
-                    trackStats.Delay += CInt(delay)
-                End If
+                    delay = MI.Get_(StreamKind.Audio, i, "Video_Delay")
+                    If IsNumeric(delay) Then
+                        trackStats.Delay += CInt(delay)
+                    End If
 
-                ' The match is exact and case-sensitive on Codec/String. An MP3 whose bit-rate
-                ' mode is neither VBR nor CBR leaves AudioType unset.
-                Select Case trackStats.Codec
+                    ' The match is exact and case-sensitive on Codec/String. An MP3 whose bit-rate
+                    ' mode is neither VBR nor CBR leaves AudioType unset.
+                    Select Case trackStats.Codec
 
-                    Case "MPEG-1 Audio layer 3"
-                        Dim bitratemode As String = MI.Get_(StreamKind.Audio, i, "BitRate_Mode")
-                        If bitratemode = "VBR" Then
-                            trackStats.AudioType = MediaInfoAudioType.MP3VBR
-                        ElseIf bitratemode = "CBR" Then
-                            trackStats.AudioType = MediaInfoAudioType.MP3CBR
-                        End If
+                        Case "MPEG-1 Audio layer 3"
+                            Dim bitratemode As String = MI.Get_(StreamKind.Audio, i, "BitRate_Mode")
+                            If bitratemode = "VBR" Then
+                                trackStats.AudioType = MediaInfoAudioType.MP3VBR
+                            ElseIf bitratemode = "CBR" Then
+                                trackStats.AudioType = MediaInfoAudioType.MP3CBR
+                            End If
 
-                    Case "AC3", "AC-3"
-                        trackStats.AudioType = MediaInfoAudioType.AC3
+                        Case "AC3", "AC-3"
+                            trackStats.AudioType = MediaInfoAudioType.AC3
 
-                    Case "PCM"
-                        trackStats.AudioType = MediaInfoAudioType.WAV
-                    Case "DTS"
-                        trackStats.AudioType = MediaInfoAudioType.DTS
-                    Case "AAC LC-SBR", "AAC LC-SBR-PS"
-                        trackStats.AudioType = MediaInfoAudioType.AACHE
-                    Case "AAC LC"
-                        trackStats.AudioType = MediaInfoAudioType.AACLC
-                    Case "MPEG-1 Audio layer 2"
-                        trackStats.AudioType = MediaInfoAudioType.MP2
-                    Case "AC3+"
-                        trackStats.AudioType = MediaInfoAudioType.EAC3
-                    Case Else
-                        trackStats.AudioType = MediaInfoAudioType.Unknown
-                End Select
+                        Case "PCM"
+                            trackStats.AudioType = MediaInfoAudioType.WAV
+                        Case "DTS"
+                            trackStats.AudioType = MediaInfoAudioType.DTS
+                        Case "AAC LC-SBR", "AAC LC-SBR-PS"
+                            trackStats.AudioType = MediaInfoAudioType.AACHE
+                        Case "AAC LC"
+                            trackStats.AudioType = MediaInfoAudioType.AACLC
+                        Case "MPEG-1 Audio layer 2"
+                            trackStats.AudioType = MediaInfoAudioType.MP2
+                        Case "AC3+"
+                            trackStats.AudioType = MediaInfoAudioType.EAC3
+                        Case Else
+                            trackStats.AudioType = MediaInfoAudioType.Unknown
+                    End Select
 
-                trackStats.LanguageTwoLetter = MI.Get_(StreamKind.Audio, i, "Language")
-                trackStats.LanguageInfo = MI.Get_(StreamKind.Audio, i, "Language_More")
-                trackStats.Language = MI.Get_(StreamKind.Audio, i, "Language/String")
+                    trackStats.LanguageTwoLetter = MI.Get_(StreamKind.Audio, i, "Language")
+                    trackStats.LanguageInfo = MI.Get_(StreamKind.Audio, i, "Language_More")
+                    trackStats.Language = MI.Get_(StreamKind.Audio, i, "Language/String")
 
-                trackStats.bitrate = MI.Get_(StreamKind.Audio, i, "BitRate")
-                trackStats.bitrate_mode = MI.Get_(StreamKind.Audio, i, "BitRate_Mode")
-                trackStats.SamplingRate = MI.Get_(StreamKind.Audio, i, "SamplingRate")
-                trackStats.channels = MI.Get_(StreamKind.Audio, i, "Channel(s)")
+                    trackStats.bitrate = MI.Get_(StreamKind.Audio, i, "BitRate")
+                    trackStats.bitrate_mode = MI.Get_(StreamKind.Audio, i, "BitRate_Mode")
+                    trackStats.SamplingRate = MI.Get_(StreamKind.Audio, i, "SamplingRate")
+                    trackStats.channels = MI.Get_(StreamKind.Audio, i, "Channel(s)")
 
-                trackStats.StreamKind = MI.Get_(StreamKind.Audio, i, "StreamKind", InfoKind.Text, InfoKind.Name)
-                trackStats.StreamKindID = Val(MI.Get_(StreamKind.Audio, i, "StreamKindID", InfoKind.Text, InfoKind.Name))
-                trackStats.StreamKindPos = Val(MI.Get_(StreamKind.Audio, i, "StreamKindPos", InfoKind.Text, InfoKind.Name))
-                trackStats.StreamOrder = New List(Of String)
-                trackStats.StreamOrder.AddRange(MI.Get_(StreamKind.Audio, i, "StreamOrder", InfoKind.Text, InfoKind.Name).Split("-"c))
+                    trackStats.StreamKind = MI.Get_(StreamKind.Audio, i, "StreamKind", InfoKind.Text, InfoKind.Name)
+                    trackStats.StreamKindID = Val(MI.Get_(StreamKind.Audio, i, "StreamKindID", InfoKind.Text, InfoKind.Name))
+                    trackStats.StreamKindPos = Val(MI.Get_(StreamKind.Audio, i, "StreamKindPos", InfoKind.Text, InfoKind.Name))
+                    trackStats.StreamOrder = New List(Of String)
+                    trackStats.StreamOrder.AddRange(MI.Get_(StreamKind.Audio, i, "StreamOrder", InfoKind.Text, InfoKind.Name).Split("-"c))
 
-                ' An empty StreamOrder comes back as a single empty element. The order is then
-                ' taken from a get_finfo line shaped like "Stream #0:1[0x12", where the part after
-                ' "0x1" is the hex of the track id. If several lines match, the last one wins.
-                If (trackStats.StreamOrder.Count = 1 AndAlso trackStats.StreamOrder(0).Trim = "") Then
+                    ' An empty StreamOrder comes back as a single empty element. The order is then
+                    ' taken from a get_finfo line shaped like "Stream #0:1[0x12", where the part after
+                    ' "0x1" is the hex of the track id. If several lines match, the last one wins.
+                    If (trackStats.StreamOrder.Count = 1 AndAlso trackStats.StreamOrder(0).Trim = "") Then
 
-                    For Each line As String In get_finfo(source)
+                        For Each line As String In get_finfo(source)
 
-                        If (System.Text.RegularExpressions.Regex.IsMatch(line.Trim, "^Stream #([0-9]{1,3}):([0-9]{1,3})\[0x1" & Hex(trackStats.id).Trim.ToLower())) Then
-                            Dim regex As New System.Text.RegularExpressions.Regex("^Stream #([0-9]{1,3}):([0-9]{1,3})")
-                            ' Regex.Split keeps the captured groups, so "Stream #0:1[0x12]..."
-                            ' gives "", "0", "1", "[0x12]...". Index 2 is the second number.
-                            Dim arResult As String() = regex.Split(line)
-                            wtrace(arResult(0))
-                            trackStats.StreamOrder(0) = arResult(2)
-                        End If
+                            If (System.Text.RegularExpressions.Regex.IsMatch(line.Trim, "^Stream #([0-9]{1,3}):([0-9]{1,3})\[0x1" & Hex(trackStats.id).Trim.ToLower())) Then
+                                Dim regex As New System.Text.RegularExpressions.Regex("^Stream #([0-9]{1,3}):([0-9]{1,3})")
+                                ' Regex.Split keeps the captured groups, so "Stream #0:1[0x12]..."
+                                ' gives "", "0", "1", "[0x12]...". Index 2 is the second number.
+                                Dim arResult As String() = regex.Split(line.Trim)
+                                wtrace(arResult(0))
+                                trackStats.StreamOrder(0) = arResult(2)
+                            End If
 
-                    Next
+                        Next
 
-                End If
+                    End If
 
 
-                ' The language is written in parentheses only when it is present.
-                trackStats.info = String.Format("{0} {1} {2} {3} {4} {5} ({6})", MI.Get_(StreamKind.Audio, i, "ID/String"), IIf(trackStats.Language = "", "", String.Format("({0})", trackStats.Language)), trackStats.Format_Commercial, MI.Get_(StreamKind.Audio, i, "BitRate/String"), MI.Get_(StreamKind.Audio, i, "BitRate_Mode"), MI.Get_(StreamKind.Audio, i, "SamplingRate/String"), MI.Get_(StreamKind.Audio, i, "Channel(s)/String"))
-                wtrace(String.Format("{0} Stream#{1} {2}", source, CStr(i), trackStats.info))
-                trackStatsContainer.Add(trackStats)
-            Next
-        End If
-        MI.Close()
-        MI = Nothing
+                    ' The language is written in parentheses only when it is present.
+                    trackStats.info = String.Format("{0} {1} {2} {3} {4} {5} ({6})", MI.Get_(StreamKind.Audio, i, "ID/String"), IIf(trackStats.Language = "", "", String.Format("({0})", trackStats.Language)), trackStats.Format_Commercial, MI.Get_(StreamKind.Audio, i, "BitRate/String"), MI.Get_(StreamKind.Audio, i, "BitRate_Mode"), MI.Get_(StreamKind.Audio, i, "SamplingRate/String"), MI.Get_(StreamKind.Audio, i, "Channel(s)/String"))
+                    wtrace(String.Format("{0} Stream#{1} {2}", source, CStr(i), trackStats.info))
+                    trackStatsContainer.Add(trackStats)
+                Next
+            End If
+        Finally
+            MI.Close()
+            MI = Nothing
+        End Try
 
         Return trackStatsContainer
 
