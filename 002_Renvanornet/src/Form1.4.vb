@@ -135,6 +135,11 @@ Partial Public Class Form1
                     ' would otherwise pick up the previous item's leftovers.
                     If fileExists(GetTempDir_Windows() & audio_input) Then killfiles(GetTempDir_Windows() & audio_input)
                     If fileExists(GetTempDir_Windows() & audio_src) Then killfiles(GetTempDir_Windows() & audio_src)
+                    For Each motif As String In New String() {"video*.ac3", "video*.mp2", "video*.mpa", "video*.wav"}
+                        For Each reste As String In Directory.GetFiles(GetTempDir_Windows(), motif)
+                            killfiles(reste)
+                        Next
+                    Next
                     If fileExists(GetTempDir_Windows() & "video.d2v") Then killfiles(GetTempDir_Windows() & "video.d2v")
 
                     ' The aspect ratio patch applies only when a patch option past index 0 is
