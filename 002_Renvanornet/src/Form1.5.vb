@@ -268,7 +268,7 @@ Partial Public Class Form1
         Dim str As String = ""
         Me.Cursor = Cursors.WaitCursor
 
-        FormActivate(True)
+        FormActivate(False)
 
         Me.ProgressBar1.Visible = True
         Me.ProgressBar1.Minimum = 0
