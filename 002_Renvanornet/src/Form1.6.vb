@@ -74,14 +74,14 @@ Partial Public Class Form1
     End Sub
     Private Sub InformationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InformationsToolStripMenuItem.Click
         Dim t As Integer
-        Dim tpsec As Integer
+        Dim tpsec As Double
         Dim msg As String = "nombre de fichiers importés : " & ListView1.Items.Count & vbCrLf
         msg &= "nombre de fichiers sélectionnés : " & ListView1.CheckedItems.Count & vbCrLf
         For Each i As ListViewItem In ListView1.Items
             t += i.Tag.duree
-            ' Each clip's seconds are rounded to a whole number before summing, so the total can
-            ' drift by up to half a second per clip. For example, 250 frames at 25 fps adds 10. An
-            ' item with an fps of zero raises an exception here.
+            ' Each clip's seconds are summed with their fractions kept, and the total is rounded
+            ' only when shown. For example, 250 frames at 25 fps adds 10. An item with an fps of
+            ' zero leads to an exception.
             tpsec += i.Tag.duree / i.Tag.fps
         Next
         msg &= "nombre total d'images : " & t & vbCrLf
