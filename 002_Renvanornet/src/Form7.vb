@@ -143,9 +143,12 @@ Public Class Form7
         If sfd.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             TextBox3.Text = sfd.FileName
 
-            ' InStr matches any substring, so ".mp" or ".t" also pass. InStr of an empty extension
-            ' returns 1, which is why the empty case is tested separately.
-            If InStr(".ts.mpg.mp4", (New FileInfo(TextBox3.Text)).Extension) = 0 Or _
+            ' InStr matches any substring of the selected mode's extensions, so a part such as ".mp"
+            ' also passes. InStr of an empty extension returns 1, which is why the empty case is
+            ' tested separately.
+            If InStr(IIf(ComboBox1.Items(ComboBox1.SelectedIndex) = "MP4", ".mp4", _
+                IIf(ComboBox1.Items(ComboBox1.SelectedIndex) = "Transport Stream", ".ts.mpg", ".mpg")), _
+                (New FileInfo(TextBox3.Text)).Extension) = 0 Or _
             (New FileInfo(TextBox3.Text)).Extension = "" Then
                 Select Case ComboBox1.Items(ComboBox1.SelectedIndex)
                     Case "MP4"
@@ -235,6 +238,8 @@ Public Class Form7
                 Else
                     MsgBox("Flux vidéo source non muxable", MsgBoxStyle.Critical)
                 End If
+                FileClose(numfic)
+                If fileExists(meta) = True Then Kill(meta)
                 Exit Sub
         End Select
         Select Case copy_patchAR.SelectedIndex
@@ -342,9 +347,8 @@ Public Class Form7
             ComboBox1.Items.Add("Program Stream")
         End If
 
-        ' The index must be below the number of modes added above; otherwise the assignment
-        ' throws.
-        ComboBox1.SelectedIndex = My.Settings.Multiplexeur_Mode
+        ' A stored index beyond the modes added above is brought back to the last mode added.
+        ComboBox1.SelectedIndex = Math.Min(My.Settings.Multiplexeur_Mode, ComboBox1.Items.Count - 1)
 
         Mplex_Format.SelectedIndex = My.Settings.Multiplexeur_PS_Mode
         ' Video_Buffer accepts 0 to 2000. NumericUpDown1 accepts -10,000,000 to 10,000,000. Stored
