@@ -9,6 +9,7 @@ Module miseajournet
     Private m_Adresse As String
     Private m_Logiciel As String
     Private m_Version As String
+    Private m_TelechargementReussi As Boolean
 
 
     Private Declare Function GetPrivateProfileString _
@@ -52,12 +53,15 @@ Module miseajournet
     Private Function download_file(ByVal url As String, ByVal chemin As String) As String
         Dim monClient As New WebClient()
         Dim counter As Long = System.Environment.TickCount
+        m_TelechargementReussi = False
         Try
             monClient.DownloadFile(url, chemin)
-            monClient.Dispose()
+            m_TelechargementReussi = True
             Return "téléchargement effectué en " & (System.Environment.TickCount - counter) / 1000 & " secondes"
         Catch ex As Exception
             Return ex.Message.ToString()
+        Finally
+            monClient.Dispose()
         End Try
     End Function
 
@@ -94,22 +98,25 @@ Module miseajournet
         Dim S1 As String
         S1 = ""
         For i = 1 To Len(Val1)
-            If IsNumeric(Mid(Val1, i, 1)) = True Then S1 = S1 & Mid(Val1, i, 1)
+            If IsNumeric(Mid(Val1, i, 1)) = True Or Mid(Val1, i, 1) = "." Then S1 = S1 & Mid(Val1, i, 1)
         Next
-        Dim V1 As Integer
-        V1 = S1
+        Dim V1() As String
+        V1 = S1.Split("."c)
         S1 = ""
         For i = 1 To Len(Val2)
-            If IsNumeric(Mid(Val2, i, 1)) = True Then S1 = S1 & Mid(Val2, i, 1)
+            If IsNumeric(Mid(Val2, i, 1)) = True Or Mid(Val2, i, 1) = "." Then S1 = S1 & Mid(Val2, i, 1)
         Next
-        Dim V2 As Integer
-        V2 = Val(S1)
-        Select Case V2
-            Case Is > V1
-                Compare_Version = True
-            Case Is <= V1
-                Compare_Version = False
-        End Select
+        Dim V2() As String
+        V2 = S1.Split("."c)
+        Compare_Version = False
+        For i = 0 To Math.Max(V1.Length, V2.Length) - 1
+            Dim N1 As Double = If(i < V1.Length, Val(V1(i)), 0)
+            Dim N2 As Double = If(i < V2.Length, Val(V2(i)), 0)
+            If N2 <> N1 Then
+                Compare_Version = (N2 > N1)
+                Exit For
+            End If
+        Next
     End Function
 
     Sub verifierMaj()
@@ -136,7 +143,13 @@ Module miseajournet
                                                     + "Souhaitez-vous télécharger cette nouvelle version ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo)
 
                     If Reponse = vbYes Then
-                        MessageBox.Show(download_file(ValLienUrl, GetTempDir_Windows & "Renvanor.net.exe"), "Téléchargement Terminé", MessageBoxButtons.OK)
+                        IO.File.Delete(GetTempDir_Windows & "Renvanor.net.exe")
+                        Dim Resultat As String = download_file(ValLienUrl, GetTempDir_Windows & "Renvanor.net.exe")
+                        If Not m_TelechargementReussi Then
+                            MessageBox.Show(Resultat, "Erreur", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Exit Sub
+                        End If
+                        MessageBox.Show(Resultat, "Téléchargement Terminé", MessageBoxButtons.OK)
                         If MessageBox.Show("Voulez vous installez le logiciel", "Installation", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = Windows.Forms.DialogResult.OK Then
                             Shell(GetTempDir_Windows & "Renvanor.net.exe")
                         End If
