@@ -141,6 +141,7 @@ Public Class VFW
 
         hic = ICOpen(cctype, ccHandler, ICMODE.QUERY)
         ICGetInfo(hic, iCi, Len(iCi))
+        ICClose(hic)
     End Sub
 
     Public Shared Sub ShowEncoderForm(ByVal fccCode As String, ByVal owner As IntPtr)
