@@ -26,6 +26,7 @@ Public Class XVID
             ' SetValue picks the registry type from the runtime type: Integer values become
             ' REG_DWORD and String values become REG_SZ.
             kEntries.SetValue(libelle, value)
+            kEntries.Close()
         End If
     End Function
 
