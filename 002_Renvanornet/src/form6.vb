@@ -73,6 +73,11 @@ Public Class Form6
         End If
     End Sub
     Sub openDS(ByVal source As String, ByVal pbox As PictureBox)
+        If FGM IsNot Nothing Then
+            If iMC IsNot Nothing Then iMC.Stop()
+            If iWC IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(iWC) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(iWC)
+            If System.Runtime.InteropServices.Marshal.IsComObject(FGM) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(FGM)
+        End If
         FGM = New FilterGraph
         Dim VMR9 As IBaseFilter = New VideoMixingRenderer9
         FGM.AddFilter(VMR9, "Video Mixing Renderer 9")
@@ -116,10 +121,11 @@ Public Class Form6
                     pixFmt = PixelFormat.Format48bppRgb
             End Select
             'Load directshow image into Bitmap
-            bmp = New Bitmap(bmiHdr.Width, bmiHdr.Height, bmiHdr.Width * (bmiHdr.BitCount >> 3), pixFmt, dataPtr)
+            Using raw As New Bitmap(bmiHdr.Width, bmiHdr.Height, ((bmiHdr.Width * bmiHdr.BitCount + 31) \ 32) * 4, pixFmt, dataPtr)
+                bmp = raw.Clone(New Rectangle(0, 0, raw.Width, raw.Height), pixFmt) ' copie : le tampon de GetCurrentImage est libéré ci-dessous
+            End Using
             'Flip it
             bmp.RotateFlip(RotateFlipType.Rotate180FlipX)
-            bmp = bmp.Clone(New Rectangle(0, 0, bmp.Width, bmp.Height), pixFmt) ' copie : le tampon de GetCurrentImage est libéré ci-dessous
         Catch ex As Exception
             If Debugger.IsAttached Then
             End If
@@ -155,6 +161,7 @@ Public Class Form6
             ' The position moves on only after the frame is grabbed, so the next pass captures the
             ' following step.
             iMP.put_CurrentPosition(current_pos + du_img)
+            If bmp Is Nothing Then Continue While
             Dim filename As String
             ' These indexes must follow the order of the ComboBox items: JPEG, BMP, PNG, TIFF.
             Select Case ComboBox1.SelectedIndex
@@ -173,15 +180,20 @@ Public Class Form6
                     bmp.Save(filename, System.Drawing.Imaging.ImageFormat.Tiff)
             End Select
 
-            bmp = bmp.GetThumbnailImage(preview_w, preview_h, Nothing, Nothing)
+            Dim thumb = bmp.GetThumbnailImage(preview_w, preview_h, Nothing, Nothing)
+            bmp.Dispose()
+            bmp = thumb
             Dim temp_pic As New Bitmap(PictureBox1.Width, PictureBox1.Height)
             Dim g As Graphics = System.Drawing.Graphics.FromImage(temp_pic)
             g.Clear(Color.Black)
             ' The frame is letterboxed and centred vertically. For a 309 by 202 box at 16/9, it is
             ' drawn 173.8 high at an offset of 14.1.
             g.DrawImage(bmp, 0, CSng((temp_pic.Height - (temp_pic.Width / ar)) / 2), temp_pic.Width, CSng(temp_pic.Width / ar))
+            g.Dispose()
             bmp.Dispose()
+            Dim old_pic As Image = PictureBox1.Image
             PictureBox1.Image = temp_pic
+            If old_pic IsNot Nothing Then old_pic.Dispose()
             Me.Refresh()
         End While
     End Sub
@@ -202,7 +214,7 @@ Public Class Form6
             End If
             Dim temp_pic As Bitmap
             Dim du As Double
-            du = (iMP.get_Duration(du))
+            iMP.get_Duration(du)
             If du = 0 Then
                 'Pour les ASF
                 du = Val(getinfofile(Form1.ListView1.SelectedItems(0).SubItems(1).Text, "Duration", StreamKind.Visual)) / 1000
@@ -218,14 +230,19 @@ Public Class Form6
             'We probably won't get it exact, but we can get it close
             GetCurrentFrame()
 
-            bmp = bmp.GetThumbnailImage(w, h, Nothing, Nothing)
+            Dim thumb = bmp.GetThumbnailImage(w, h, Nothing, Nothing)
+            bmp.Dispose()
+            bmp = thumb
             temp_pic = New Bitmap(pbox.Width, pbox.Height)
             Dim g As Graphics = System.Drawing.Graphics.FromImage(temp_pic)
             g.Clear(Color.Black)
             g.DrawImage(bmp, 0, CSng((temp_pic.Height - (temp_pic.Width / local_ar)) / 2), temp_pic.Width, CSng(temp_pic.Width / local_ar))
+            g.Dispose()
             bmp.Dispose()
             bmp = temp_pic
+            Dim old_pic As Image = PictureBox1.Image
             PictureBox1.Image = temp_pic
+            If old_pic IsNot Nothing Then old_pic.Dispose()
         Catch exa As Exception
             If Debugger.IsAttached Then
                 MsgBox(exa.Message)
