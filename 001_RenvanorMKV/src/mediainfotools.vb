@@ -92,16 +92,12 @@ Public Module mediainfotools
                 ' element; both fall through to the section-name branch.
                 arFile = blocInfo.Replace(vbLf, "").Replace(vbCr, "").Split(":", 2, StringSplitOptions.RemoveEmptyEntries)
                 If arFile.Length > 1 Then
-                    ' A label already stored in the same section, under its French name when it has
-                    ' one, is skipped, so the first value is kept.
-                    If myhash.ContainsKey(IIf(nameBloc.Length > 0, nameBloc & "::", "") & If(dico.ContainsKey(arFile(0).TrimStart.TrimEnd.ToLower), dico(arFile(0).TrimStart.TrimEnd.ToLower), arFile(0).TrimStart().TrimEnd)) = True Then Continue For
-                    If dico.ContainsKey(arFile(0).TrimStart.TrimEnd.ToLower) Then
-                        ' Known labels are stored under their French name, for example
-                        ' "Video::Largeur" with the value "1 920 pixels".
-                        myhash.Add(IIf(nameBloc.Length > 0, nameBloc & "::", "") & dico(arFile(0).TrimStart.TrimEnd.ToLower), arFile(1).TrimStart().TrimEnd)
-                    Else
-                        myhash.Add(IIf(nameBloc.Length > 0, nameBloc & "::", "") & arFile(0).TrimStart().TrimEnd, arFile(1).TrimStart().TrimEnd)
-                    End If
+                    ' Known labels are stored under their French name, for example "Video::Largeur"
+                    ' with the value "1 920 pixels". A label already stored in the same section is
+                    ' skipped, so the first value is kept.
+                    Dim cle As String = IIf(nameBloc.Length > 0, nameBloc & "::", "") & If(dico.ContainsKey(arFile(0).TrimStart.TrimEnd.ToLower), dico(arFile(0).TrimStart.TrimEnd.ToLower), arFile(0).TrimStart().TrimEnd)
+                    If myhash.ContainsKey(cle) Then Continue For
+                    myhash.Add(cle, arFile(1).TrimStart().TrimEnd)
                 Else
                     Try
                         If arFile.Count <> 0 Then
