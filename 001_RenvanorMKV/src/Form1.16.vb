@@ -29,24 +29,7 @@ Partial Public Class Form1
                 Dim pw As Integer = sender.bounds.width - 2
                 ' The bar is drawn one pixel row at a time over rows 1 to 17, the same area as the
                 ' red fill. The red shows only when export is Nothing.
-                FillRow(e.Graphics, Color.FromArgb(255, 177, 250, 178), p, 1, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 132, 241, 133), p, 2, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 107, 232, 109), p, 3, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 103, 225, 106), p, 4, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 100, 219, 103), p, 5, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 96, 212, 101), p, 6, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 92, 205, 98), p, 7, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 88, 198, 95), p, 8, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 85, 191, 92), p, 9, pw)
-
-                FillRow(e.Graphics, Color.FromArgb(255, 22, 170, 37), p, 10, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 24, 160, 38), p, 11, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 27, 149, 38), p, 12, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 29, 138, 39), p, 13, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 32, 128, 40), p, 14, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 32, 118, 40), p, 15, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 36, 107, 41), p, 16, pw)
-                FillRow(e.Graphics, Color.FromArgb(255, 43, 91, 45), p, 17, pw)
+                FillBand(e.Graphics, p, pw)
 
                 For Each it As ListViewItem In ListView2.Items
                     Dim c As Chapitre = CType(it.Tag, Chapitre)
@@ -108,10 +91,24 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub FillRow(ByVal g As Graphics, ByVal c As Color, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer)
-        Using br As New SolidBrush(c)
-            g.FillRectangle(br, New System.Drawing.RectangleF(x, y, w, 1))
-        End Using
+    Private Shared ReadOnly couleurs_bande() As Color = { _
+        Color.FromArgb(255, 177, 250, 178), Color.FromArgb(255, 132, 241, 133), Color.FromArgb(255, 107, 232, 109), _
+        Color.FromArgb(255, 103, 225, 106), Color.FromArgb(255, 100, 219, 103), Color.FromArgb(255, 96, 212, 101), _
+        Color.FromArgb(255, 92, 205, 98), Color.FromArgb(255, 88, 198, 95), Color.FromArgb(255, 85, 191, 92), _
+        Color.FromArgb(255, 22, 170, 37), Color.FromArgb(255, 24, 160, 38), Color.FromArgb(255, 27, 149, 38), _
+        Color.FromArgb(255, 29, 138, 39), Color.FromArgb(255, 32, 128, 40), Color.FromArgb(255, 32, 118, 40), _
+        Color.FromArgb(255, 36, 107, 41), Color.FromArgb(255, 43, 91, 45)}
+
+    ''' <summary>
+    ''' Fills the green gradient band of Panel1 and Panel5, w pixels wide from x: one colour per
+    ''' one-pixel row, rows 1 to 17.
+    ''' </summary>
+    Private Sub FillBand(ByVal g As Graphics, ByVal x As Integer, ByVal w As Integer)
+        For y As Integer = 1 To couleurs_bande.Length
+            Using br As New SolidBrush(couleurs_bande(y - 1))
+                g.FillRectangle(br, New System.Drawing.RectangleF(x, y, w, 1))
+            End Using
+        Next
     End Sub
 
     ''' <summary>

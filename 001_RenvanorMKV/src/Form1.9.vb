@@ -29,23 +29,7 @@ Partial Public Class Form1
                     slice_fin_x = CType(Math.Ceiling(((CType(s.Tag, routine.SyncPoint).FinToFrame) - CType(s.Tag, routine.SyncPoint).DebutToFrame) / slice_position_x * slice_largeur), Integer)
                     ' Seventeen one-pixel rows at y = 1 to 17 draw the vertical gradient inside
                     ' the 18 px band outlined above.
-                    FillRow(e.Graphics, Color.FromArgb(255, 177, 250, 178), slice_start_x, 1, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 132, 241, 133), slice_start_x, 2, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 107, 232, 109), slice_start_x, 3, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 103, 225, 106), slice_start_x, 4, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 100, 219, 103), slice_start_x, 5, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 96, 212, 101), slice_start_x, 6, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 92, 205, 98), slice_start_x, 7, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 88, 198, 95), slice_start_x, 8, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 85, 191, 92), slice_start_x, 9, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 22, 170, 37), slice_start_x, 10, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 24, 160, 38), slice_start_x, 11, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 27, 149, 38), slice_start_x, 12, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 29, 138, 39), slice_start_x, 13, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 32, 128, 40), slice_start_x, 14, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 32, 118, 40), slice_start_x, 15, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 36, 107, 41), slice_start_x, 16, slice_fin_x)
-                    FillRow(e.Graphics, Color.FromArgb(255, 43, 91, 45), slice_start_x, 17, slice_fin_x)
+                    FillBand(e.Graphics, slice_start_x, slice_fin_x)
                 Next s
                 '---til
                 Dim til_start_x As Integer
