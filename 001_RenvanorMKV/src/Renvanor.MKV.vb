@@ -9,7 +9,7 @@ Partial Public Class Form1
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         'crop click
         If export Is Nothing Then Exit Sub
-        If Not (p_GraphBuilder Is Nothing) And Not (export Is Nothing) Then
+        If Not (p_GraphBuilder Is Nothing) Then
             Dim hr As New Integer
             Dim o_pos As Double
             hr = p_MediaPosition.get_CurrentPosition(o_pos)
