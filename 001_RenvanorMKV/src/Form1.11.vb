@@ -70,6 +70,7 @@ Partial Public Class Form1
                 If File.Exists(od.FileName) Then
                     flstream = File.OpenRead(od.FileName)
                     Dim flformatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    flformatter.Binder = New routine.TypesDuProjet
                     Dim extfile As String = Path.GetExtension(od.FileName)
                     If extfile = ".clmkv" Then ' chargement d'une liste
                         Dim lflexp As New List(Of routine.fileexport)

@@ -417,6 +417,7 @@ Partial Public Class Form1
             If File.Exists(source) Then
                 Using fs As Stream = File.OpenRead(source)
                     Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    formatter.Binder = New TypesDuProjet
                     alljobs = CType(formatter.Deserialize(fs), List(Of fileexport))
                     fs.Close()
                 End Using

@@ -383,6 +383,7 @@ Partial Public Class Form1
 
                 Dim optionstream As New FileStream(source_file, FileMode.Open, FileAccess.Read, FileShare.Read)
                 Dim binaryformatter As New BinaryFormatter()
+                binaryformatter.Binder = New TypesDuProjet
                 Try
                     kk = CType(binaryformatter.Deserialize(optionstream), List(Of x264opts))
                 Finally

@@ -191,6 +191,7 @@ Partial Public Class Form1
                     Dim new_x264 As x264opts
                     Try
                         Dim soapFormatterIn As New SoapFormatter()
+                        soapFormatterIn.Binder = New TypesDuProjet
                         new_x264 = CType(soapFormatterIn.Deserialize(fileStreamIn), x264opts)
                     Finally
                         fileStreamIn.Close()

@@ -168,6 +168,7 @@ Partial Public Class Form1
                         Dim myStream As Stream = File.OpenRead(sSource)
 
                         Dim myBinaryFormatter As New BinaryFormatter()
+                        myBinaryFormatter.Binder = New TypesDuProjet
 
                         Try
                             ofe = DirectCast(myBinaryFormatter.Deserialize(myStream), fileexport)

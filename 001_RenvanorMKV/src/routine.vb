@@ -3029,6 +3029,24 @@ Public Module routine
         End Function
     End Class
     ''' <summary>
+    ''' Lets a project, job list or preset file rebuild only this program's own types and the
+    ''' framework types that they hold (text, numbers, lists, a table, a rectangle, a picture).
+    ''' Any other type stops the read.
+    ''' </summary>
+    Public Class TypesDuProjet
+        Inherits Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName, False)
+            If t Is Nothing OrElse Not permis(t) Then Throw New Runtime.Serialization.SerializationException(String.Format("type '{0}' refusé", typeName))
+            Return t
+        End Function
+        Private Shared Function permis(ByVal t As Type) As Boolean
+            If t.IsArray Then Return permis(t.GetElementType)
+            If t.IsGenericType Then Return t.GetGenericTypeDefinition Is GetType(List(Of )) AndAlso t.GetGenericArguments.All(AddressOf permis)
+            Return t.IsPrimitive OrElse t.IsEnum OrElse t.Assembly Is GetType(TypesDuProjet).Assembly OrElse {GetType(String), GetType(Guid), GetType(Hashtable), GetType(Rectangle), GetType(Bitmap)}.Contains(t)
+        End Function
+    End Class
+    ''' <summary>
     ''' Application error that may log and show a message box as soon as it is constructed, even
     ''' before it is thrown.
     ''' </summary>
