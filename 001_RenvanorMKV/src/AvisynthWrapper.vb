@@ -268,7 +268,7 @@ Partial Module AvisynthWrapper
             End If
         End Sub
 
-        Public Sub ReadAudio(ByVal buffer As Byte, ByVal offset As Long, ByVal count As Integer)
+        Public Sub ReadAudio(ByVal buffer() As Byte, ByVal offset As Long, ByVal count As Integer)
             Dim gc As Runtime.InteropServices.GCHandle = Runtime.InteropServices.GCHandle.Alloc(buffer, Runtime.InteropServices.GCHandleType.Pinned)
             Try
                 Me.ReadAudio(gc.AddrOfPinnedObject, offset, count)

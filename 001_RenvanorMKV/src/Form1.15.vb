@@ -208,7 +208,7 @@ Partial Public Class Form1
                     Dim t As Long
                     ' In this mode the trackbar counts ten-thousandths of a second, so 30 s
                     ' becomes 300000.
-                    Long.TryParse(CType(ListView2.SelectedItems(0).Tag, Chapitre).DebutToFrame * 1 / export.v_FrameRate * 10000, t)
+                    t = CLng(CType(ListView2.SelectedItems(0).Tag, Chapitre).DebutToFrame * 1 / export.v_FrameRate * 10000)
                     TrackBar1.Value = t
                 Catch ex As Exception
                     wtrace(String.Format("FrameOut_DoubleClick->Directshow {0}", ex.Message))

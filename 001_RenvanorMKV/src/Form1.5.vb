@@ -87,7 +87,7 @@ Partial Public Class Form1
 
             End If
 
-            If e.KeyCode = Keys.PageUp Then
+            If e.KeyCode = Keys.PageUp And export IsNot Nothing Then
 
                 Select Case e.Modifiers
 
@@ -161,7 +161,7 @@ Partial Public Class Form1
 
                 End If
 
-                If e.KeyCode = Keys.PageUp Then
+                If e.KeyCode = Keys.PageUp And export IsNot Nothing Then
 
                     Select Case e.Modifiers
 
@@ -909,13 +909,13 @@ Partial Public Class Form1
 
             End If
 
-            ' A timeout of -1 waits without limit, and the loop repeats until the returned event
-            ' code is 0.
+            ' A timeout of 0 does not wait, and the loop repeats until the returned event code is 0,
+            ' once a pending completion has been read.
             Dim evCode As EventCode
 
             Do
 
-                p_MediaEvent.WaitForCompletion(-1, evCode)
+                p_MediaEvent.WaitForCompletion(0, evCode)
 
 
             Loop Until evCode = 0

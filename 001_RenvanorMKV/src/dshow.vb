@@ -362,14 +362,14 @@ Public Module DShow
             hr = pStreamInfo.Info(0, m_mt, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
             Dim ar, fr As Double
             Select Case m_mt.formatType
-                Case FormatType.VideoInfo
+                Case FormatType.VideoInfo, FormatType.MpegVideo
                     Dim VihMediaType As VideoInfoHeader
                     VihMediaType = CType(Marshal.PtrToStructure(m_mt.formatPtr, GetType(VideoInfoHeader)), VideoInfoHeader)
                     ar = VihMediaType.BmiHeader.Width
                     fr = VihMediaType.BmiHeader.Height
                     ar = ar / fr
 
-                Case FormatType.Mpeg2Video, FormatType.MpegVideo
+                Case FormatType.Mpeg2Video
                     Dim Mpeg2MediaType As framegrabber.MPEG2VideoInfo
                     Mpeg2MediaType = CType(Marshal.PtrToStructure(m_mt.formatPtr, GetType(framegrabber.MPEG2VideoInfo)), framegrabber.MPEG2VideoInfo)
                     ar = Mpeg2MediaType.hdr.PictAspectRatioX

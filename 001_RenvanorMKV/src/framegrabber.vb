@@ -464,7 +464,7 @@ Public Module framegrabber
 
 
                 Case FormatType.MpegVideo
-                    Dim mpegInfo As MPEG2VideoInfo = CType(Marshal.PtrToStructure(mt.formatPtr, GetType(VideoInfoHeader)), MPEG2VideoInfo)
+                    Dim mpegInfo As VideoInfoHeader = CType(Marshal.PtrToStructure(mt.formatPtr, GetType(VideoInfoHeader)), VideoInfoHeader)
 
             End Select
             If mt.majorType = MediaType.Video Then
@@ -769,7 +769,7 @@ Public Module framegrabber
 
 
                     Case FormatType.MpegVideo
-                        Dim mpegInfo As MPEG2VideoInfo = CType(Marshal.PtrToStructure(ammedia.formatPtr, GetType(VideoInfoHeader)), MPEG2VideoInfo)
+                        Dim mpegInfo As VideoInfoHeader = CType(Marshal.PtrToStructure(ammedia.formatPtr, GetType(VideoInfoHeader)), VideoInfoHeader)
 
                 End Select
 
@@ -1059,7 +1059,6 @@ Public Module framegrabber
         g.Clear(Color.Black)
 
         Dim sourcepic As Bitmap = DirectCast(Bitmap.FromFile(filename), Bitmap)
-        Dim ggo As System.Drawing.Graphics = Graphics.FromImage(sourcepic)
 
         Dim w, h, y, x As Integer
         ' calculate for heigthest size

@@ -850,7 +850,7 @@ Public Module routine
                 PrintLine(filenumber, "FFIndex(" & quote(fe.sourcefile) & ")")
                 PrintLine(filenumber, "FFVideoSource(" & quote(fe.sourcefile) & ")")
             End If
-            PrintLine(filenumber, String.Format("AssumeFPS({0})", fe.v_FrameRate.ToString))
+            PrintLine(filenumber, String.Format("AssumeFPS({0})", fe.v_FrameRate.ToString.Replace(",", ".")))
             PrintLine(filenumber, "}")
             PrintLine(filenumber, "catch(errmsg) {")
             avs_v_directshow(filenumber, fe)
@@ -2064,7 +2064,9 @@ Public Module routine
                 Try
                     Dim old_pathwork As String = _pathwork
 
-                    If Directory.Exists((Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value))) Then
+                    ' A folder named after the file is removed only when empty, since it may be the
+                    ' user's own.
+                    If Directory.Exists((Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value))) AndAlso Directory.GetFileSystemEntries(Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value)).Length = 0 Then
                         Directory.Delete((Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value)), True)
 
                     End If
@@ -2099,7 +2101,8 @@ Public Module routine
 
                 Catch ex As Exception
                     ' Any failure falls back to a folder named by m_id under the system temp path.
-                    _pathwork = Path.GetTempPath() + "\" + m_id.ToString()
+                    _pathwork = Path.GetTempPath() + "\" + m_id.ToString() + "\"
+                    Directory.CreateDirectory(_pathwork)
                     wtrace(ex.Message)
                 End Try
 

@@ -47,9 +47,13 @@ Public Class MkvBatchTests
         Dim tb As TextBox = f.Destination_TB
         ' Un nom seul va dans le dossier de la source, avec l'extension du conteneur.
         f.RadioButton1.Checked = True
+        ' Un dossier du même nom à côté reste intact.
+        Dim homonyme As String = Directory.CreateDirectory(Path.Combine(source, "film")).FullName
+        File.WriteAllText(Path.Combine(homonyme, "garde.txt"), "")
         tb.Text = "film"
         Evenement(tb, "OnValidating", New ComponentModel.CancelEventArgs)
         Assert.Equal(Path.Combine(source, "film.mkv"), Path.GetFullPath(export.destination))
+        Assert.True(File.Exists(Path.Combine(homonyme, "garde.txt")))
         Assert.Equal(export.destination, tb.Text)
         f.RadioButton2.Checked = True
         Assert.EndsWith("film.mp4", export.destination)
@@ -69,9 +73,15 @@ Public Class MkvBatchTests
         f.ComboBox2.SelectedIndex = 2
         f.ComboBox2.Tag = choisi
         f.no_combobox2 = False
+        ' Un fichier y tient la place du dossier de travail : celui-ci est créé dans le dossier temporaire.
+        Dim bouche As String = Path.Combine(choisi, export.m_id.ToString)
+        File.WriteAllText(bouche, "")
         tb.Text = Path.Combine(source, "autre")
         Evenement(tb, "OnValidating", New ComponentModel.CancelEventArgs)
+        File.Delete(bouche)
         Assert.Equal(Path.Combine(choisi, "autre.mp4"), Path.GetFullPath(export.destination))
+        Assert.True(Directory.Exists(export.pathwork), export.pathwork)
+        Assert.StartsWith(Path.GetTempPath(), Path.GetFullPath(export.pathwork))
         f.ComboBox2.SelectedIndex = 0
         f.RadioButton1.Checked = True
     End Sub

@@ -150,6 +150,17 @@ Public Class MkvJobsTests
         Assert.Equal(f.get_framepos().ToString, f.FrameIn.Text)
         Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.O))
         Assert.Equal(f.get_framepos().ToString, f.FrameOut.Text)
+        ' Sans fichier chargé, PageUp dans une case d'image ne fait rien.
+        Dim courant As routine.fileexport = export
+        export = Nothing
+        f.FrameIn.Focus()
+        f.FrameIn.Text = "5"
+        Try
+            Appel(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.PageUp))
+        Finally
+            export = courant
+        End Try
+        Assert.Equal("5", f.FrameIn.Text)
     End Sub
 
     <Fact>
@@ -183,6 +194,20 @@ Public Class MkvJobsTests
         f.ListView2.Items.Clear()
         Assert.Equal(n - 1, dedans)
         Assert.Equal(dedans, (xml.Length - xml.Replace("<ChapterAtom>", "").Length) \ "<ChapterAtom>".Length)
+    End Sub
+
+    <Fact>
+    Public Sub M8_DoubleClicSurUnChapitreAvecUneCadenceNonEntiere()
+        Dim f As Form1 = MkvTests.Principal()
+        Deposer(f, fabrique("ntsc.mp4", "-f lavfi -i testsrc=size=320x240:rate=30000/1001 -f lavfi -i sine=f=440 -t 2 -c:v libx264 -pix_fmt yuv420p -c:a aac"))
+        Onglet(f, f.TabPage10)
+        f.ListView2.Items.Clear()
+        f.ListView2.Items.Add("c").Tag = New Chapitre("c", 10L, 10L)
+        f.ListView2.Items(0).Selected = True
+        Appel(f, "ListView2_MouseDoubleClick", f.ListView2, New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        f.ListView2.Items.Clear()
+        ' 10 images à 29,97 i/s : 0,3337 s, en dix-millièmes de seconde.
+        Assert.InRange(f.TrackBar1.Value, 3330, 3340)
     End Sub
 
     <Fact>
