@@ -2066,8 +2066,9 @@ Public Module routine
 
                     ' A folder named after the file is removed only when empty, since it may be the
                     ' user's own.
-                    If Directory.Exists((Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value))) AndAlso Directory.GetFileSystemEntries(Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value)).Length = 0 Then
-                        Directory.Delete((Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value)), True)
+                    Dim homonyme As String = Path.GetDirectoryName(value) + "\" + Path.GetFileNameWithoutExtension(value)
+                    If Directory.Exists(homonyme) AndAlso Directory.GetFileSystemEntries(homonyme).Length = 0 Then
+                        Directory.Delete(homonyme, True)
 
                     End If
                     ' The work folder is named by m_id inside the folder of the value.
